@@ -1,0 +1,35 @@
+''' <summary>
+''' Utilitários puros de nomeação de arquivos e pastas.
+''' </summary>
+Public NotInheritable Class FileNaming
+    Private Sub New()
+    End Sub
+
+    ''' <summary>
+    ''' Remove caracteres inválidos do nome de ficheiro de forma compatível com qualquer sistema.
+    ''' </summary>
+    Public Shared Function CleanFileName(fileName As String) As String
+        If fileName Is Nothing Then Return "NewFile"
+
+        Dim invalid As Char() = IO.Path.GetInvalidFileNameChars()
+        ' Empty entries are dropped, so a run of invalid characters becomes one underscore and
+        ' leading or trailing ones vanish, for example "a<>b?" becomes "a_b".
+        Dim cleaned As String = String.Join("_",
+            fileName.Split(invalid, StringSplitOptions.RemoveEmptyEntries)).TrimEnd("."c)
+
+        ' An empty input, or one made only of invalid characters or dots, falls back to "NewFile".
+        Return If(String.IsNullOrWhiteSpace(cleaned), "NewFile", cleaned)
+    End Function
+
+    ''' <summary>
+    ''' Garante que um caminho termina com backslash.
+    ''' </summary>
+    Public Shared Function EnsureTrailingBackslash(path As String) As String
+        ' Null and empty paths are returned unchanged, not turned into "\".
+        If String.IsNullOrEmpty(path) Then Return path
+        If path(path.Length - 1) <> "\"c Then
+            Return path & "\"
+        End If
+        Return path
+    End Function
+End Class

@@ -1,0 +1,56 @@
+Partial Class frmPesquisaN
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label1 As Label
+    Friend WithEvents rdoDontPrint As RadioButton
+    Friend WithEvents rdoPrint As RadioButton
+    Friend WithEvents Label2 As Label
+    Friend WithEvents txtnstrHeaderText As TextBox
+    Friend WithEvents txtResultDetails As TextBox
+    Friend WithEvents btnPasteFromClipboard As Button
+    Friend WithEvents btnPasteFromClipboard1 As Button
+    Friend WithEvents lstResults As ListBox
+    Friend WithEvents Button4 As Button
+    Friend WithEvents btnExecute As Button
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents creditos As Label
+    Friend WithEvents btnSave As Button
+    Friend WithEvents txtStrHeaderUnidadeNucleo As TextBox
+    Friend WithEvents txtStrHeaderUnidadeseccao As TextBox
+    Friend WithEvents txtStrHeaderUnidadeComarca As TextBox
+    Friend WithEvents lblStrHeaderUnidadeseccao As Label
+    Friend WithEvents lblStrHeaderUnidadeNucleo As Label
+    Friend WithEvents lblStrHeaderUnidadeComarca As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents txtStrHeaderLog As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txtStrHeaderExport As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txtStrHeaderQpdf As TextBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Tab2 As TabControl
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents txtStrHeaderOutput As TextBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents btnCopyResultDetails As Button
+    Friend WithEvents btnsync As Button
+    Friend WithEvents btnCopyResultDetails1 As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents lstResultsRef As ListBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents txtResultDetailsRef As TextBox
+    Friend WithEvents Label17 As Label
+    Friend WithEvents btnCopyResultDetailsf4 As Button
+    Friend WithEvents chkEnableHeader As CheckBox
+    Friend WithEvents chkSkipMergePDF As CheckBox
+    Friend WithEvents chkUnidadeOrganicaCompleta As CheckBox
+    Friend WithEvents chkDisplayReferencia As CheckBox
+    Friend WithEvents chkDisplayNuipcText As CheckBox
+    Friend WithEvents chkDisplayDataRegisto As CheckBox
+    Friend WithEvents chkDisplayUserName As CheckBox
+    Friend WithEvents chkDisplayUnidadeseccao As CheckBox
+End Class

@@ -27,9 +27,10 @@ Public Class AhkScripts
 
     Private Shared Function GetAhkTempPath() As String
         ' This is InstallationManager's temp folder, not the TempPath field of this class. All
-        ' status, result and REG files written by the scripts land here, and Cleanup does not
-        ' touch them. Backslashes are doubled before the path is placed inside generated AHK
-        ' string literals, and the scripts join file names with "\\" to match.
+        ' status and REG files written by the scripts land here (ahk_result.txt goes to the
+        ' avulsos folder that ProcessingForm reads), and Cleanup does not touch them.
+        ' Backslashes are doubled before the path is placed inside generated AHK string
+        ' literals, and the scripts join file names with "\\" to match.
         Return InstallationManager.TempPath.Replace("\", "\\")
     End Function
 
@@ -743,7 +744,7 @@ Public Class AhkScripts
                "value1 := ControlGetText(""AfxOleControl4214"")" & vbCrLf &
                "value2 := ControlGetText(""AfxOleControl4218"")" & vbCrLf &
                "value3 := ControlGetText(""Edit2"")" & vbCrLf &
-               "FileAppend(value1 . ""|"" . value2 . ""|"" . value3, """ & GetAhkTempPath() & "\\" & "ahk_result.txt"")"
+               "FileAppend(value1 . ""|"" . value2 . ""|"" . value3, """ & Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "avulsos", "ahk_result.txt").Replace("\", "\\") & """)"
         End Get
     End Property
 

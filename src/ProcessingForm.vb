@@ -81,16 +81,6 @@ Public Class ProcessingForm
         End Try
     End Sub
 
-    ' DPI change event handler
-    Private Sub ProcessingForm_DpiChanged(sender As Object, e As DpiChangedEventArgs) Handles Me.DpiChanged
-        Try
-            LogMessage($"DPI changed from {e.DeviceDpiOld} to {e.DeviceDpiNew}")
-            AdjustForDpi()
-        Catch ex As Exception
-            LogError($"Error handling DPI change: {ex.Message}")
-        End Try
-    End Sub
-
     ''' <summary>
     ''' Examples: at 144 DPI the scale is 1.5, giving 33 px rows, unchanged buttons, and Label5 at
     ''' 11.25 pt. At 192 DPI the scale is 2.0, giving 44 px rows, 50 px buttons, and 15 pt. Below 96
@@ -100,7 +90,7 @@ Public Class ProcessingForm
     Private Sub AdjustForDpi()
         Try
             ' Get current DPI scaling
-            Dim scaleFactor As Single = DeviceDpi / 96.0F
+            Dim scaleFactor As Single = CurrentAutoScaleDimensions.Width / 96.0F
 
             ' Adjust DataGridView row heights based on DPI and content
             Dim baseRowHeight As Integer = 22  ' Base row height for 96 DPI
@@ -124,7 +114,7 @@ Public Class ProcessingForm
             ' Adjust fonts for label (using the existing Label5 control)
             Label5.Font = New Font(Label5.Font.FontFamily, Math.Max(8.0F, 9.0F * (scaleFactor / 1.2F)), Label5.Font.Style)
 
-            LogMessage($"Display adjusted for DPI: {DeviceDpi}, Scale Factor: {scaleFactor}")
+            LogMessage($"Display adjusted for DPI: {CurrentAutoScaleDimensions.Width}, Scale Factor: {scaleFactor}")
         Catch ex As Exception
             LogError($"Error adjusting for DPI: {ex.Message}")
         End Try
@@ -207,7 +197,7 @@ Public Class ProcessingForm
     ''' </summary>
     Private Sub ConfigureGrids()
         ' Get current DPI for appropriate scaling
-        Dim scaleFactor As Single = DeviceDpi / 96.0F
+        Dim scaleFactor As Single = CurrentAutoScaleDimensions.Width / 96.0F
         Dim baseRowHeight As Integer = 22  ' Base row height for 96 DPI
         Dim scaledRowHeight As Integer = Math.Max(baseRowHeight, CInt(baseRowHeight * scaleFactor))
 

@@ -784,8 +784,8 @@ Public Class frmDigitalizacao
                 LogExecution($"Código de barras: {barcodeText}")
                 LogExecution($"Origem: {If(Not String.IsNullOrWhiteSpace(manual), "Manual", "Detectado")}")
 
-                Dim outputFilePath = Path.Combine(attachmentsDirectory, $"{barcodeText}.txt")
-                Dim clipboardFilePath = Path.Combine(attachmentsDirectory, $"REG{barcodeText}.txt")
+                Dim outputFilePath = Path.Combine(InstallationManager.TempPath, $"{barcodeText}.txt")
+                Dim clipboardFilePath = Path.Combine(InstallationManager.TempPath, $"REG{barcodeText}.txt")
 
 
                 ' Copia para Clipboard

@@ -1,0 +1,61 @@
+Imports System.Text
+
+''' <summary>Processar Papeis Avulsos (issue 11, jobs 18a-18c) through ProcessingForm's own code.</summary>
+<Collection("Forms")>
+Public Class ProcessingFormTests
+    Implements IDisposable
+
+    Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
+    Private ReadOnly form As New ProcessingForm()
+    Private ReadOnly inputFolder As String = NewFolder("avulsos_entrada")
+    Private ReadOnly avulsos As String = Path.Combine(Path.GetDirectoryName(GetType(ProcessingForm).Assembly.Location), "avulsos")
+
+    Public Sub New()
+        form.Show()
+        Pump(Function() form.IsHandleCreated, 5)
+        For Each old In Directory.GetFiles(avulsos, "Lista001_*")
+            File.Delete(old)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+        answerer.Dispose()
+    End Sub
+
+    Private Function Table(name As String) As DataTable
+        Return CType(Priv(form, name), DataTable)
+    End Function
+
+    Private Function Column(name As String) As String()
+        Return Table(name).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray()
+    End Function
+
+    <Fact> Sub J18a_TxtAndPdfListsFillTheInputGrid()
+        Dim txt = Path.Combine(inputFolder, "lista.txt")
+        File.WriteAllText(txt, "123/24.5PBLSB" & vbCrLf & vbCrLf & "  45/23.0T9LSB  " & vbCrLf & "7/22.1JAFAR" & vbCrLf, Encoding.GetEncoding(1252))
+        Priv(form, "ImportTextFile", txt)
+        Assert.Equal({"123/24.5PBLSB", "45/23.0T9LSB", "7/22.1JAFAR"}, Column("dtInput"))
+
+        Dim pdf = MakePdf(Path.Combine(inputFolder, "lista.pdf"), "Processo 0123-24 . 5ABCDE e apenso", "Repetido 123/24.5ABCDE", "Outro 88/21.7T9PRT-A")
+        Priv(form, "ImportPdfFile", pdf)
+        Assert.Equal({"123/24.5ABCDE", "88/21.7T9PRT-A"}, Column("dtInput"))
+        Assert.Same(Table("dtInput"), Find(Of DataGridView)(form, "DataGridView1").DataSource)
+    End Sub
+
+    <Fact> Sub J18c_ExportsNotFoundTxtAndFoundXlsx()
+        Table("dtNotFound").Rows.Add("45/23.0T9LSB")
+        Table("dtFound").Rows.Add("123/24.5PBLSB", "02/01/2024", "Dra. Ana Sousa", "1.ª Secção")
+        Find(Of Button)(form, "btnExportNotFound").PerformClick()
+        Find(Of Button)(form, "btnExportFound").PerformClick()
+
+        Dim txt = Directory.GetFiles(avulsos, "Lista001_naoDistribuidos_*.txt").Single()
+        Assert.Equal("45/23.0T9LSB" & vbTab & vbCrLf, File.ReadAllText(txt, Encoding.GetEncoding(1252)))
+        Dim xlsx = Directory.GetFiles(avulsos, "Lista001_Distribuidos_*.xlsx").Single()
+        Using book As New ClosedXML.Excel.XLWorkbook(xlsx)
+            Dim sheet = book.Worksheet(1)
+            Assert.Equal({"NUIPC", "Data Distribuição", "Magistrado", "Secção"}, Enumerable.Range(1, 4).Select(Function(c) sheet.Cell(1, c).GetString()))
+            Assert.Equal({"123/24.5PBLSB", "02/01/2024", "Dra. Ana Sousa", "1.ª Secção"}, Enumerable.Range(1, 4).Select(Function(c) sheet.Cell(2, c).GetString()))
+        End Using
+    End Sub
+End Class

@@ -150,14 +150,13 @@ Public Class BarcodeReader
 
     Private Shared Function RotateImage(bmp As Bitmap, angle As Single) As Bitmap
         Dim rotated As New Bitmap(bmp.Width, bmp.Height)
-        rotated.SetResolution(bmp.HorizontalResolution, bmp.VerticalResolution)
         Using g As Graphics = Graphics.FromImage(rotated)
             ' VB "/" is floating-point division, so the pivot is the exact centre, e.g. 801 wide
             ' gives 400.5.
             g.TranslateTransform(bmp.Width / 2, bmp.Height / 2)
             g.RotateTransform(angle)
             g.TranslateTransform(-bmp.Width / 2, -bmp.Height / 2)
-            g.DrawImage(bmp, New Point(0, 0))
+            g.DrawImage(bmp, 0, 0, bmp.Width, bmp.Height) ' pixel for pixel: Mono's new bitmaps have no resolution to copy
         End Using
         Return rotated
     End Function

@@ -112,7 +112,7 @@ Public Class frmDigitalizacao
         attachmentsBindingSource = New BindingSource With {.DataSource = attachmentsTable}
 
         With DataGridView1
-            .DataSource = attachmentsBindingSource
+            .AllowUserToAddRows = False ' rows come from the files; Mono's new row also swallows the first bound row
             .AutoGenerateColumns = False
             .Columns.Clear()
 
@@ -124,6 +124,7 @@ Public Class frmDigitalizacao
 
             .Columns.Add("ManualBarcode", "Registo Manual")
             .Columns("ManualBarcode").DataPropertyName = "ManualBarcode"
+            .DataSource = attachmentsBindingSource ' after the columns: Mono binds a column when it meets the data source
 
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End With
@@ -155,11 +156,11 @@ Public Class frmDigitalizacao
             Dim checkBoxColumn As New DataGridViewCheckBoxColumn With {
             .HeaderText = "Registar",
             .Name = "Registar",
-            .AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells,
             .FlatStyle = FlatStyle.Standard,
             .ThreeState = False
         }
             .Columns.Add(checkBoxColumn)
+            checkBoxColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells ' after Add: Mono sizes it before the new row has its cell
 
             .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End With

@@ -50,7 +50,7 @@ Public Class ProcessingFormTests
         Find(Of Button)(form, "btnExportFound").PerformClick()
 
         Dim txt = Directory.GetFiles(avulsos, "Lista001_naoDistribuidos_*.txt").Single()
-        Assert.Equal("45/23.0T9LSB" & vbTab & vbCrLf, File.ReadAllText(txt, Encoding.GetEncoding(1252)))
+        Assert.Equal("45/23.0T9LSB" & vbTab & Environment.NewLine, File.ReadAllText(txt, Encoding.GetEncoding(1252)))
         Dim xlsx = Directory.GetFiles(avulsos, "Lista001_Distribuidos_*.xlsx").Single()
         Using book As New ClosedXML.Excel.XLWorkbook(xlsx)
             Dim sheet = book.Worksheet(1)

@@ -97,6 +97,11 @@ Namespace iText.Kernel.Pdf
         Public Sub New(reader As PdfReader)
             _reader = reader
             Doc = Open(reader.Path, PdfDocumentOpenMode.Import)
+            Try
+                OwnerRestricted = TextDoc.IsEncrypted
+            Catch ex As Exception
+                ' PdfPig could not read it; PDFsharp did, which is enough to copy pages.
+            End Try
         End Sub
 
         Public Sub New(writer As PdfWriter)
@@ -108,11 +113,10 @@ Namespace iText.Kernel.Pdf
             _reader = reader
             _writer = writer
             Doc = Open(reader.Path, PdfDocumentOpenMode.Modify)
-            If OwnerRestricted Then Throw New Global.iText.Kernel.Exceptions.BadPasswordException("PdfReader is not opened with owner password")
         End Sub
 
-        ' Opens without a password, as iText does: a user password throws BadPasswordException, and an
-        ' owner password alone marks the document as restricted (pages may be read, not copied).
+        ' Opens without a password, as iText does: a needed password throws BadPasswordException. An
+        ' encrypted file that opens without one may be read but not copied or changed.
         Private Function Open(path As String, mode As PdfDocumentOpenMode) As PS.PdfDocument
             Dim asked As Boolean = False
             Try
@@ -121,7 +125,6 @@ Namespace iText.Kernel.Pdf
                                                                      args.Abort = True
                                                                  End Sub, Nothing)
                 If asked OrElse d Is Nothing Then Throw New Global.iText.Kernel.Exceptions.BadPasswordException("Bad user password. Password is not provided or wrong password provided.")
-                OwnerRestricted = d.SecuritySettings.IsEncrypted
                 Return d
             Catch ex As Global.iText.Kernel.Exceptions.BadPasswordException
                 Throw
@@ -163,8 +166,9 @@ Namespace iText.Kernel.Pdf
             Return New PdfPage(Me, p)
         End Function
 
+        ' A page from CopyTo is already at the end of this document (PDFsharp imports by appending).
         Public Function AddPage(page As PdfPage) As PdfPage
-            page.Page = Doc.Pages.Add(page.Page)
+            If page.Owner IsNot Me Then page.Page = Doc.Pages.Add(page.Page)
             Return page
         End Function
 
@@ -205,12 +209,9 @@ Namespace iText.Kernel.Pdf
             Return New Global.iText.Kernel.Geom.Rectangle(CSng(b.X1), CSng(b.Y1), CSng(b.Width), CSng(b.Height))
         End Function
 
-        ' The page is imported into the target document here; AddPage puts it in the page list.
         Public Function CopyTo(toDocument As PdfDocument) As PdfPage
             If Owner.OwnerRestricted Then Throw New Global.iText.Kernel.Exceptions.BadPasswordException("PdfReader is not opened with owner password")
-            Dim imported = toDocument.Doc.Pages.Add(Page)
-            toDocument.Doc.Pages.Remove(imported)
-            Return New PdfPage(toDocument, imported)
+            Return New PdfPage(toDocument, toDocument.Doc.Pages.Add(Page))
         End Function
     End Class
 

@@ -385,7 +385,7 @@ Namespace iText.Layout
         ' (x, y) is the anchor point; the alignments say which side of the text block sits on it.
         Public Function ShowTextAligned(p As Paragraph, x As Single, y As Single, pageNumber As Integer, textAlign As TextAlignment, vertAlign As VerticalAlignment, radAngle As Single) As Canvas
             Dim w, h As Double
-            Dim lines = p.Block(w, h)
+            Dim lines = p.SetTextAlignment(textAlign).Block(w, h)
             Dim left = If(textAlign = TextAlignment.RIGHT, x - w, If(textAlign = TextAlignment.CENTER, x - w / 2, x))
             Dim top = PageHeight - y - If(vertAlign = VerticalAlignment.BOTTOM, h, If(vertAlign = VerticalAlignment.MIDDLE, h / 2, 0))
             p.DrawLines(G, lines, left, top, w)

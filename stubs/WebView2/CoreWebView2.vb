@@ -1,7 +1,6 @@
 ' Stand-in for WebView2's core (Microsoft.Web.WebView2.Core): no page engine and no script here. Navigate
 ' sets the address and raises NavigationCompleted; a local file that is not a web page is downloaded
 ' (copied) as a browser downloads what it does not show; virtual hosts resolve to their folders.
-Imports System.Windows.Forms
 
 Namespace Microsoft.Web.WebView2.Core
 

@@ -399,7 +399,7 @@ Public Class ConverterEmail
                     End If
                 End Try
             Next
-            Marshal.ReleaseComObject(doc)
+            ConverterExcel.SafeReleaseComObject(doc)
             doc = Nothing
         End If
         ' Quitting the Word application with retries
@@ -417,7 +417,7 @@ Public Class ConverterEmail
                     End If
                 End Try
             Next
-            Marshal.ReleaseComObject(wordApp)
+            ConverterExcel.SafeReleaseComObject(wordApp)
             wordApp = Nothing
         End If
         ' Forcefully terminating the Word process if it's still running

@@ -31,11 +31,11 @@ Public Class ConverterImage
             If wordDoc IsNot Nothing Then
                 ' Closes the temporary document without saving.
                 wordDoc.Close(False)
-                Marshal.ReleaseComObject(wordDoc)
+                ConverterExcel.SafeReleaseComObject(wordDoc)
             End If
             If createNewApp AndAlso wordApp IsNot Nothing Then
                 wordApp.Quit()
-                Marshal.ReleaseComObject(wordApp)
+                ConverterExcel.SafeReleaseComObject(wordApp)
                 ' Finalizes remaining wrappers so Word can exit.
                 GC.Collect()
                 GC.WaitForPendingFinalizers()

@@ -35,11 +35,11 @@ Public Class ConverterPowerPoint
         Finally
             If presentation IsNot Nothing Then
                 presentation.Close()
-                Marshal.ReleaseComObject(presentation)
+                ConverterExcel.SafeReleaseComObject(presentation)
             End If
             If ownApp AndAlso app IsNot Nothing Then
                 app.Quit()
-                Marshal.ReleaseComObject(app)
+                ConverterExcel.SafeReleaseComObject(app)
                 ' Drops leftover COM wrappers so the PowerPoint process started here can exit.
                 GC.Collect()
                 GC.WaitForPendingFinalizers()

@@ -21,11 +21,11 @@ Public Class ConverterWord
             If document IsNot Nothing Then
                 ' False discards changes instead of saving them to the source file.
                 document.Close(False)
-                Marshal.ReleaseComObject(document)
+                ConverterExcel.SafeReleaseComObject(document)
             End If
             If ownApp AndAlso app IsNot Nothing Then
                 app.Quit()
-                Marshal.ReleaseComObject(app)
+                ConverterExcel.SafeReleaseComObject(app)
                 ' Drops leftover COM wrappers so the Word process started here can exit.
                 GC.Collect()
                 GC.WaitForPendingFinalizers()

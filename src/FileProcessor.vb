@@ -856,8 +856,8 @@ Public Class FileProcessor
         Finally
             ' The COM references are released and the GC forced so the Outlook objects created
             ' here are freed now, not at some later collection.
-            If mail IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(mail)
-            If outlookApp IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookApp)
+            If mail IsNot Nothing Then ConverterExcel.SafeReleaseComObject(mail)
+            If outlookApp IsNot Nothing Then ConverterExcel.SafeReleaseComObject(outlookApp)
             GC.Collect()
             GC.WaitForPendingFinalizers()
         End Try

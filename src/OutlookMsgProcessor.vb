@@ -65,7 +65,7 @@ Public Class OutlookMsgProcessor
             ' Runs on success and on failure; the shared Application stays alive until
             ' CleanupOutlookApp.
             If outlookMsg IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookMsg)
+                ConverterExcel.SafeReleaseComObject(outlookMsg)
             End If
         End Try
     End Function
@@ -174,7 +174,7 @@ Public Class OutlookMsgProcessor
     Public Shared Sub CleanupOutlookApp()
         If _outlookApp IsNot Nothing Then
             _outlookApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookApp)
+            ConverterExcel.SafeReleaseComObject(_outlookApp)
             ' Clearing the field makes the next OutlookApp access start a new instance.
             _outlookApp = Nothing
         End If

@@ -44,8 +44,22 @@ Namespace Microsoft.Office.Interop.Excel
             _app = app
         End Sub
 
+        ''' <summary>.csv/.prn/.txt as delimited text (";", "," or tab), anything else through ClosedXML.</summary>
         Public Function Open(Filename As String, Optional UpdateLinks As Object = Nothing, Optional [ReadOnly] As Object = Nothing) As Workbook
-            Throw New NotImplementedException()
+            If Not {".csv", ".prn", ".txt"}.Contains(Path.GetExtension(Filename).ToLowerInvariant()) Then Return New Workbook(_app, New XLWorkbook(Filename))
+            Dim wb As New XLWorkbook()
+            Dim ws = wb.AddWorksheet("Folha1")
+            Dim lines = File.ReadAllLines(Filename)
+            Dim sep = If(lines.Any(Function(l) l.Contains(";")), ";"c, If(lines.Any(Function(l) l.Contains(",")), ","c, vbTab(0)))
+            For r = 0 To lines.Length - 1
+                Dim fields = lines(r).Split(sep)
+                For c = 0 To fields.Length - 1
+                    Dim v = fields(c).Trim().Trim(""""c)
+                    Dim d As Double
+                    If Double.TryParse(v, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, d) Then ws.Cell(r + 1, c + 1).Value = d Else ws.Cell(r + 1, c + 1).Value = v
+                Next
+            Next
+            Return New Workbook(_app, wb)
         End Function
 
         Public Function Add() As Workbook
@@ -65,7 +79,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Sub
 
         Public Sub ExportAsFixedFormat(Type As XlFixedFormatType, Optional Filename As Object = Nothing)
-            Throw New NotImplementedException()
+            Dim pdf As New PdfOut()
+            For Each ws As Worksheet In Worksheets
+                ws.DrawTo(pdf)
+            Next
+            pdf.Save(CStr(Filename))
         End Sub
 
         Public Sub SaveAs(Filename As Object)
@@ -83,10 +101,9 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub New(list As List(Of Worksheet))
             _list = list
         End Sub
-        Default Public ReadOnly Property Item(Index As Object) As Worksheet
+        Default Public ReadOnly Property Item(Index As Integer) As Worksheet
             Get
-                If TypeOf Index Is String Then Return _list.First(Function(s) s.Name = CStr(Index))
-                Return _list(CInt(Index) - 1)
+                Return _list(Index - 1)
             End Get
         End Property
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
@@ -132,6 +149,47 @@ Namespace Microsoft.Office.Interop.Excel
                 Return New Range(Me, Cells.XL, Excel.Range.Kind.Columns)
             End Get
         End Property
+
+        ''' <summary>The print area (else the used cells) as a grid on pages of the page setup's orientation and
+        ''' margins; with Zoom False the columns are shrunk to the page width, else drawn at Zoom percent.</summary>
+        Friend Sub DrawTo(pdf As PdfOut)
+            Dim ps = PageSetup
+            Dim area = If(ps.PrintArea <> "", XL.Range(ps.PrintArea), XL.RangeUsed())
+            If area Is Nothing Then Return
+            Dim landscape = ps.Orientation = XlPageOrientation.xlLandscape
+            Dim pw = If(landscape, 842, 595), ph = If(landscape, 595, 842)
+            Dim cols = area.Columns().Where(Function(c) Not c.WorksheetColumn().IsHidden).Select(Function(c) c.ColumnNumber()).ToList()
+            Dim widths = cols.Select(Function(c) ColumnPoints(c)).ToList()
+            Dim scale = If(TypeOf ps.Zoom Is Boolean, Math.Min(1, (pw - ps.LeftMargin - ps.RightMargin) / widths.Sum()), CDbl(ps.Zoom) / 100)
+            Dim plain = PdfOut.Font(9 * scale), bold = PdfOut.Font(9 * scale, True)
+            Dim pen As New XPen(XColors.Gray, 0.5)
+            pdf.NewPage(pw, ph)
+            pdf.Y = ps.TopMargin
+            For Each row In area.Rows().Where(Function(r) Not r.WorksheetRow().IsHidden)
+                Dim h = XL.Row(row.RowNumber()).Height * scale
+                If pdf.Y + h > ph - ps.BottomMargin Then
+                    pdf.NewPage(pw, ph)
+                    pdf.Y = ps.TopMargin
+                End If
+                Dim x = ps.LeftMargin
+                For i = 0 To cols.Count - 1
+                    Dim cell = XL.Cell(row.RowNumber(), cols(i))
+                    Dim box As New XRect(x, pdf.Y, widths(i) * scale, h)
+                    pdf.Gfx.DrawRectangle(pen, box)
+                    pdf.Gfx.Save()
+                    pdf.Gfx.IntersectClip(box)
+                    pdf.Gfx.DrawString(cell.GetFormattedString(), If(cell.Style.Font.Bold, bold, plain), XBrushes.Black, New XRect(x + 2 * scale, pdf.Y, box.Width - 4 * scale, h), XStringFormats.CenterLeft)
+                    pdf.Gfx.Restore()
+                    x += box.Width
+                Next
+                pdf.Y += h
+            Next
+        End Sub
+
+        ''' <summary>Column width (in characters) as points, as Excel turns it into pixels.</summary>
+        Friend Function ColumnPoints(column As Integer) As Double
+            Return (XL.Column(column).Width * 7 + 5) * 0.75
+        End Function
 
         ''' <summary>An address ("A1", "$A$1:$C$5") or two corner cells.</summary>
         Public Function Range(Cell1 As Object, Optional Cell2 As Object = Nothing) As Range
@@ -203,47 +261,58 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ''' <summary>Throws once the range's cells have been deleted, as Excel does.</summary>
         Public ReadOnly Property Address As String
             Get
+                If Not XL.RangeAddress.IsValid Then Throw New InvalidOperationException("As células do intervalo foram eliminadas.")
                 Return XL.RangeAddress.ToStringFixed()
             End Get
         End Property
 
-        Public Property Value As Object
-            Get
-                Throw New NotImplementedException()
-            End Get
+        ''' <summary>Sets every cell of the range (DBNull and Nothing leave it blank).</summary>
+        Public WriteOnly Property Value As Object
             Set(value As Object)
-                Throw New NotImplementedException()
+                XL.Value = XLCellValue.FromObject(value, Globalization.CultureInfo.InvariantCulture)
             End Set
         End Property
 
         ''' <summary>Width in points of the columns.</summary>
         Public ReadOnly Property Width As Double
             Get
-                Throw New NotImplementedException()
+                Return XL.Columns().Sum(Function(c) Worksheet.ColumnPoints(c.ColumnNumber()))
             End Get
         End Property
         ''' <summary>Height in points of the rows.</summary>
         Public ReadOnly Property Height As Double
             Get
-                Throw New NotImplementedException()
+                Return XL.Rows().Sum(Function(r) r.WorksheetRow().Height)
             End Get
         End Property
 
         Public ReadOnly Property Font As New Font(Me)
         Public ReadOnly Property Interior As New Interior(Me)
 
+        ''' <summary>The nearest cell with content above (xlUp) or to the left (xlToLeft), else the first row or column.</summary>
         Public Function [End](Direction As XlDirection) As Range
-            Throw New NotImplementedException()
+            Dim ws = Worksheet.XL
+            If Direction = XlDirection.xlUp Then
+                Dim above = ws.Column(Column).CellsUsed().Where(Function(c) c.Address.RowNumber < Row).LastOrDefault()
+                Return New Range(Worksheet, ws.Cell(If(above?.Address.RowNumber, 1), Column).AsRange())
+            End If
+            Dim before = ws.Row(Row).CellsUsed().Where(Function(c) c.Address.ColumnNumber < Column).LastOrDefault()
+            Return New Range(Worksheet, ws.Cell(Row, If(before?.Address.ColumnNumber, 1)).AsRange())
         End Function
 
+        ''' <summary>Cells below move up, or for a range taller than wide, cells to the right move left.</summary>
         Public Sub Delete()
-            Throw New NotImplementedException()
+            XL.Delete(If(XL.RowCount() > XL.ColumnCount(), XLShiftDeletedCells.ShiftCellsLeft, XLShiftDeletedCells.ShiftCellsUp))
         End Sub
 
+        ''' <summary>Fits the width of each column of the range to its content.</summary>
         Public Sub AutoFit()
-            Throw New NotImplementedException()
+            For Each c In XL.Columns()
+                c.WorksheetColumn().AdjustToContents()
+            Next
         End Sub
     End Class
 

@@ -1,6 +1,9 @@
 ' Stand-in for Microsoft.Office.Interop.Outlook: Session.OpenSharedItem reads a .msg with
 ' MsgReader; a mail made with CreateItem is written by Send as an .eml (MimeKit) into the folder
 ' "outbox" beside the running program (AppDomain base directory), since nothing here can send it.
+Imports MimeKit
+Imports MsgReader.Outlook
+
 Namespace Microsoft.Office.Interop.Outlook
 
     Public Enum OlBodyFormat
@@ -23,8 +26,31 @@ Namespace Microsoft.Office.Interop.Outlook
     End Class
 
     Public Class [NameSpace]
+        ''' <summary>A .msg file as a MailItem; an attached message becomes a .msg attachment.</summary>
         Public Function OpenSharedItem(Path As String) As Object
-            Throw New NotImplementedException()
+            Using msg As New Storage.Message(Path, FileAccess.Read)
+                Dim item As New MailItem With {
+                    .Subject = If(msg.Subject, ""),
+                    .Body = If(msg.BodyText, ""),
+                    .HTMLBody = If(msg.BodyHtml, ""),
+                    .SenderName = If(msg.Sender?.DisplayName, ""),
+                    .SenderEmailAddress = If(msg.Sender?.Email, ""),
+                    .SentOn = If(msg.SentOn?.LocalDateTime, Date.MinValue),
+                    .[To] = String.Join("; ", msg.Recipients.Where(Function(r) r.Type = RecipientType.To).Select(Function(r) If(r.DisplayName, r.Email)))}
+                item.BodyFormat = If(item.HTMLBody <> "", OlBodyFormat.olFormatHTML, OlBodyFormat.olFormatPlain)
+                For Each a In msg.Attachments
+                    If TypeOf a Is Storage.Attachment Then
+                        Dim att = DirectCast(a, Storage.Attachment)
+                        item.Attachments.List.Add(New Attachment With {.FileName = If(att.FileName, ""), .DisplayName = If(att.FileName, ""), .Data = att.Data})
+                    ElseIf TypeOf a Is Storage.Message Then
+                        Dim inner = DirectCast(a, Storage.Message)
+                        Dim ms As New MemoryStream()
+                        inner.Save(ms)
+                        item.Attachments.List.Add(New Attachment With {.FileName = If(inner.FileName, "mensagem.msg"), .DisplayName = If(inner.Subject, ""), .Data = ms.ToArray()})
+                    End If
+                Next
+                Return item
+            End Using
         End Function
     End Class
 
@@ -39,8 +65,21 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property [To] As String = ""
         Public ReadOnly Property Attachments As New Attachments()
 
+        ''' <summary>Writes the message, with its attachments, as outbox\&lt;time&gt;_&lt;id&gt;.eml beside the program.</summary>
         Public Sub Send()
-            Throw New NotImplementedException()
+            Dim msg As New MimeMessage With {.Subject = Subject, .Date = DateTimeOffset.Now}
+            Dim recipients As InternetAddressList = Nothing
+            If InternetAddressList.TryParse([To].Replace(";", ","), recipients) Then msg.To.AddRange(recipients)
+            Dim builder As New BodyBuilder With {.TextBody = Body}
+            If HTMLBody <> "" Then builder.HtmlBody = HTMLBody
+            For Each a In Attachments.List
+                builder.Attachments.Add(a.FileName, a.Data)
+            Next
+            msg.Body = builder.ToMessageBody()
+            Dim outbox = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "outbox")
+            Directory.CreateDirectory(outbox)
+            msg.WriteTo(Path.Combine(outbox, $"{DateTime.Now:yyyyMMdd_HHmmss_fff}_{Guid.NewGuid():N}.eml"))
+            SentOn = DateTime.Now
         End Sub
     End Class
 

@@ -104,6 +104,7 @@ Namespace Microsoft.Office.Interop.Word
         Public Property DifferentFirstPageHeaderFooter As Integer
     End Class
 
+    ''' <summary>One section per document.</summary>
     Public Class Sections
         Private ReadOnly _section As Section
         Friend Sub New(doc As Document)
@@ -111,7 +112,6 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
         Default Public ReadOnly Property Item(Index As Integer) As Section
             Get
-                If Index <> 1 Then Throw New ArgumentOutOfRangeException(NameOf(Index))
                 Return _section
             End Get
         End Property
@@ -314,7 +314,7 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property Borders As New Borders()
         Public ReadOnly Property Rows As New Rows()
         Public Property PreferredWidth As Single
-        Public Property AllowAutoFit As Boolean = True
+        Public Property AllowAutoFit As Boolean
         Friend Sub New(rows As Integer, columns As Integer)
             RowCount = rows
             ColumnCount = columns
@@ -325,8 +325,8 @@ Namespace Microsoft.Office.Interop.Word
         Public Function Cell(Row As Integer, Column As Integer) As Cell
             Return Cells((Row - 1) * ColumnCount + Column - 1)
         End Function
+        ''' <summary>Column widths are fixed here already.</summary>
         Public Sub AutoFitBehavior(Behavior As WdAutoFitBehavior)
-            AllowAutoFit = False
         End Sub
     End Class
 
@@ -386,26 +386,269 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Class InlineShape
         Friend Image As XImage
+        Private _width As Single, _height As Single
         Public ReadOnly Property Type As WdInlineShapeType = WdInlineShapeType.wdInlineShapePicture
-        Public Property Width As Single
-        Public Property Height As Single
         Public Property LockAspectRatio As MsoTriState
 
+        ''' <summary>In points; with the aspect ratio locked, setting one side scales the other.</summary>
+        Public Property Width As Single
+            Get
+                Return _width
+            End Get
+            Set(value As Single)
+                If LockAspectRatio = MsoTriState.msoTrue AndAlso _width > 0 Then _height *= value / _width
+                _width = value
+            End Set
+        End Property
+        Public Property Height As Single
+            Get
+                Return _height
+            End Get
+            Set(value As Single)
+                If LockAspectRatio = MsoTriState.msoTrue AndAlso _height > 0 Then _width *= value / _height
+                _height = value
+            End Set
+        End Property
+
+        ''' <summary>Formats PDFsharp cannot read (GIF, TIFF, ...) are turned into PNG through System.Drawing first.</summary>
         Friend Shared Function FromBytes(data As Byte()) As InlineShape
-            Throw New NotImplementedException()
+            Dim img As XImage
+            Try
+                img = XImage.FromStream(New MemoryStream(data))
+            Catch ex As Exception
+                Dim png As New MemoryStream()
+                Using bmp = System.Drawing.Image.FromStream(New MemoryStream(data))
+                    bmp.Save(png, System.Drawing.Imaging.ImageFormat.Png)
+                End Using
+                png.Position = 0
+                img = XImage.FromStream(png)
+            End Try
+            Return New InlineShape With {.Image = img, ._width = CSng(img.PointWidth), ._height = CSng(img.PointHeight)}
         End Function
     End Class
 
+    ''' <summary>Reads a file into the body: OOXML package, RTF, HTML, MIME message or plain text.</summary>
     Friend Module DocReader
-        Sub Read(path As String, body As Story)
-            Throw New NotImplementedException()
+        Sub Read(fileName As String, body As Story)
+            Dim head = File.ReadAllBytes(fileName).Take(2).ToArray()
+            If head.Length = 2 AndAlso head(0) = &H50 AndAlso head(1) = &H4B Then
+                ReadDocx(fileName, body)
+                Return
+            End If
+            If head.Length = 2 AndAlso head(0) = &HD0 AndAlso head(1) = &HCF Then
+                Throw New NotSupportedException("Formato binário do Word não suportado: " & fileName)
+            End If
+            Dim text = File.ReadAllText(fileName)
+            Dim ext = Path.GetExtension(fileName).ToLowerInvariant()
+            If text.TrimStart().StartsWith("{\rtf") Then
+                body.AddText(RtfText(text))
+            ElseIf ext = ".html" OrElse ext = ".htm" Then
+                Dim dir = Path.GetDirectoryName(Path.GetFullPath(fileName))
+                AddHtml(text, body,
+                    Function(src)
+                        Dim f = Path.Combine(dir, Uri.UnescapeDataString(src))
+                        Return If(File.Exists(f), File.ReadAllBytes(f), Nothing)
+                    End Function)
+            ElseIf ext = ".mht" OrElse ext = ".mhtml" OrElse ext = ".eml" OrElse text.StartsWith("MIME-Version:", StringComparison.OrdinalIgnoreCase) Then
+                ReadMime(fileName, body)
+            Else
+                body.AddText(text)
+            End If
         End Sub
+
+        Private Sub ReadDocx(path As String, body As Story)
+            Using wd = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(path, False)
+                For Each el In wd.MainDocumentPart.Document.Body.Elements()
+                    If TypeOf el Is W.Paragraph Then body.AddText(ParaText(el))
+                    If TypeOf el Is W.Table Then
+                        For Each row In el.Elements(Of W.TableRow)()
+                            body.AddText(String.Join("  |  ", row.Elements(Of W.TableCell)().Select(Function(c) String.Join(" ", c.Elements(Of W.Paragraph)().Select(AddressOf ParaText)))))
+                        Next
+                    End If
+                Next
+            End Using
+        End Sub
+
+        Private Function ParaText(p As DocumentFormat.OpenXml.OpenXmlElement) As String
+            Return String.Concat(p.Descendants().Select(Function(e) If(TypeOf e Is W.Text, DirectCast(e, W.Text).Text, If(TypeOf e Is W.TabChar, vbTab, If(TypeOf e Is W.Break, vbCr, "")))))
+        End Function
+
+        ''' <summary>The HTML part (its images found by cid: or location among the other parts), else the text part.</summary>
+        Private Sub ReadMime(path As String, body As Story)
+            Dim msg = MimeKit.MimeMessage.Load(path)
+            If msg.HtmlBody Is Nothing Then
+                body.AddText(If(msg.TextBody, ""))
+                Return
+            End If
+            AddHtml(msg.HtmlBody, body,
+                Function(src)
+                    Dim part = msg.BodyParts.OfType(Of MimeKit.MimePart)().FirstOrDefault(
+                        Function(p) (src.StartsWith("cid:") AndAlso p.ContentId = src.Substring(4)) OrElse (p.ContentLocation IsNot Nothing AndAlso p.ContentLocation.ToString() = src))
+                    If part Is Nothing Then Return Nothing
+                    Dim ms As New MemoryStream()
+                    part.Content.DecodeTo(ms)
+                    Return ms.ToArray()
+                End Function)
+        End Sub
+
+        ''' <summary>Block elements and br end paragraphs; img becomes a picture where its source is found.</summary>
+        Private Sub AddHtml(html As String, body As Story, findImage As Func(Of String, Byte()))
+            Dim doc As New HtmlAgilityPack.HtmlDocument()
+            doc.LoadHtml(html)
+            Dim line As New StringBuilder()
+            Dim flush = Sub()
+                            Dim t = Regex.Replace(line.ToString(), "\s+", " ").Trim()
+                            If t <> "" Then body.Items.Add(New Paragraph(body, t))
+                            line.Clear()
+                        End Sub
+            Dim walk As Action(Of HtmlAgilityPack.HtmlNode) = Nothing
+            walk = Sub(node)
+                       For Each n In node.ChildNodes
+                           If n.NodeType = HtmlAgilityPack.HtmlNodeType.Text Then line.Append(HtmlAgilityPack.HtmlEntity.DeEntitize(n.InnerText))
+                           If n.NodeType <> HtmlAgilityPack.HtmlNodeType.Element OrElse {"script", "style", "head", "title"}.Contains(n.Name) Then Continue For
+                           Dim block = Regex.IsMatch(n.Name, "^(p|div|br|tr|li|h[1-6]|table|ul|ol|blockquote|pre|hr|img)$")
+                           If block Then flush()
+                           If n.Name = "td" OrElse n.Name = "th" Then line.Append(" ")
+                           Dim data = If(n.Name = "img", findImage(n.GetAttributeValue("src", "")), Nothing)
+                           If data IsNot Nothing Then
+                               Try
+                                   body.Items.Add(InlineShape.FromBytes(data))
+                               Catch ex As Exception
+                                   ' A picture in a format nothing here reads is left out.
+                               End Try
+                           End If
+                           walk(n)
+                           If block Then flush()
+                       Next
+                   End Sub
+            walk(doc.DocumentNode)
+            flush()
+        End Sub
+
+        ''' <summary>Text of an RTF document: font, colour, style, picture and "\*" groups are skipped.</summary>
+        Function RtfText(rtf As String) As String
+            Dim sb As New StringBuilder()
+            Dim outer As New Stack(Of Boolean)
+            Dim skipping = False
+            Dim i = 0
+            While i < rtf.Length
+                Dim c = rtf(i)
+                i += 1
+                If c = "{"c Then
+                    outer.Push(skipping)
+                ElseIf c = "}"c Then
+                    If outer.Count > 0 Then skipping = outer.Pop()
+                ElseIf c = "\"c AndAlso i < rtf.Length Then
+                    Dim m = Regex.Match(rtf.Substring(i, Math.Min(40, rtf.Length - i)), "^([a-z]+)(-?\d+)? ?|^'([0-9a-fA-F]{2})|^.", RegexOptions.Singleline)
+                    i += m.Length
+                    Dim ctl = m.Groups(1).Value
+                    If m.Value = "*" OrElse {"fonttbl", "colortbl", "stylesheet", "info", "pict", "object", "themedata", "colorschememapping", "latentstyles", "datastore", "listtable", "listoverridetable", "rsidtbl", "generator", "xmlnstbl"}.Contains(ctl) Then
+                        skipping = True
+                    ElseIf skipping Then
+                    ElseIf ctl = "par" OrElse ctl = "line" Then
+                        sb.Append(vbCr)
+                    ElseIf ctl = "tab" Then
+                        sb.Append(vbTab)
+                    ElseIf ctl = "u" Then
+                        sb.Append(ChrW(CInt(m.Groups(2).Value) And &HFFFF))
+                        If i < rtf.Length AndAlso rtf(i) = "?"c Then i += 1
+                    ElseIf m.Groups(3).Success Then
+                        sb.Append(Encoding.GetEncoding(1252).GetString({Convert.ToByte(m.Groups(3).Value, 16)}))
+                    ElseIf "\{}".Contains(m.Value) Then
+                        sb.Append(m.Value)
+                    End If
+                ElseIf Not skipping AndAlso c <> vbCr AndAlso c <> vbLf Then
+                    sb.Append(c)
+                End If
+            End While
+            Return sb.ToString()
+        End Function
     End Module
 
-    Friend Module DocWriter
-        Sub Write(doc As Document, path As String)
-            Throw New NotImplementedException()
+    ''' <summary>Lays out the document on PageSetup-sized pages: the header on top, then the body.</summary>
+    Friend Class DocWriter
+        Private ReadOnly _doc As Document
+        Private ReadOnly _pdf As New PdfOut()
+        Private _pages As Integer
+
+        Private Sub New(doc As Document)
+            _doc = doc
         End Sub
-    End Module
+
+        Shared Sub Write(doc As Document, path As String)
+            Dim w As New DocWriter(doc)
+            w.NewPage()
+            w.Draw(doc.Body, w.Left, w.TextWidth, True)
+            w._pdf.Save(path)
+        End Sub
+
+        Private ReadOnly Property Left As Double
+            Get
+                Return _doc.PageSetup.LeftMargin + _doc.PageSetup.Gutter
+            End Get
+        End Property
+        Private ReadOnly Property TextWidth As Double
+            Get
+                Return _doc.PageSetup.PageWidth - Left - _doc.PageSetup.RightMargin
+            End Get
+        End Property
+
+        ''' <summary>First page: the first-page header when the section asks for one; other pages: the primary header.</summary>
+        Private Sub NewPage()
+            Dim ps = _doc.PageSetup
+            _pdf.NewPage(ps.PageWidth, ps.PageHeight)
+            _pages += 1
+            Dim which = If(_pages = 1 AndAlso ps.DifferentFirstPageHeaderFooter <> 0, WdHeaderFooterIndex.wdHeaderFooterFirstPage, WdHeaderFooterIndex.wdHeaderFooterPrimary)
+            Dim header As HeaderFooter = Nothing
+            _pdf.Y = 36
+            If _doc.Sections(1).HeaderStories.TryGetValue(which, header) Then Draw(header.Content, Left, TextWidth, False)
+            _pdf.Y = Math.Max(ps.TopMargin, _pdf.Y + 12)
+        End Sub
+
+        ''' <summary>Draws the story from the current Y; the body (breaks = True) goes on to new pages.</summary>
+        Private Sub Draw(story As Story, x As Double, width As Double, breaks As Boolean)
+            Dim bottom = _doc.PageSetup.PageHeight - _doc.PageSetup.BottomMargin
+            For Each item In story.Items
+                If TypeOf item Is Paragraph Then
+                    Dim p = DirectCast(item, Paragraph)
+                    Dim f = PdfOut.Font(p.Font.Size, p.Font.Bold, p.Font.Italic)
+                    _pdf.Y += p.SpaceBefore
+                    For Each line In _pdf.Wrap(p.Text, f, width)
+                        If breaks AndAlso _pdf.Y + f.GetHeight() > bottom Then NewPage()
+                        _pdf.DrawLine(line, f, x, width, p.Alignment = WdParagraphAlignment.wdAlignParagraphCenter)
+                    Next
+                    _pdf.Y += p.SpaceAfter
+                ElseIf TypeOf item Is InlineShape Then
+                    Dim s = DirectCast(item, InlineShape)
+                    Dim scale = Math.Min(1, Math.Min(width / s.Width, (bottom - _doc.PageSetup.TopMargin) / s.Height))
+                    If breaks AndAlso _pdf.Y + s.Height * scale > bottom Then NewPage()
+                    _pdf.Gfx.DrawImage(s.Image, x, _pdf.Y, s.Width * scale, s.Height * scale)
+                    _pdf.Y += s.Height * scale
+                ElseIf TypeOf item Is Table Then
+                    DrawTable(DirectCast(item, Table), x, width)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>Equal columns over the preferred width; each row as tall as its fullest cell.</summary>
+        Private Sub DrawTable(t As Table, x As Double, width As Double)
+            Dim cw = If(t.PreferredWidth > 0, Math.Min(t.PreferredWidth, width), width) / t.ColumnCount
+            Dim pen As New XPen(XColors.Black, CInt(t.Borders.OutsideLineWidth) / 8)
+            x += t.Rows.LeftIndent
+            For r = 1 To t.RowCount
+                Dim top = _pdf.Y, rowBottom = top
+                For c = 1 To t.ColumnCount
+                    Dim cell = t.Cell(r, c)
+                    _pdf.Y = top + cell.TopPadding
+                    Draw(cell.Content, x + (c - 1) * cw + cell.LeftPadding, cw - cell.LeftPadding - cell.RightPadding, False)
+                    rowBottom = Math.Max(rowBottom, _pdf.Y + cell.BottomPadding)
+                Next
+                For c = 0 To t.ColumnCount - 1
+                    If t.Borders.Enable <> 0 Then _pdf.Gfx.DrawRectangle(pen, x + c * cw, top, cw, rowBottom - top)
+                Next
+                _pdf.Y = rowBottom
+            Next
+        End Sub
+    End Class
 
 End Namespace

@@ -166,6 +166,10 @@ Partial Public Class frmPesquisaN
         Return New HeaderInfo(Me)
     End Function
 
+    Public Function GetCurrentHeaderInfo() As HeaderInfo
+        Return New HeaderInfo(Me)
+    End Function
+
 #Region "Export functions"
 
     Public ReadOnly Property ExportPath As String Implements IExportUi.ExportPath

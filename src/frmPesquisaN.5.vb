@@ -88,6 +88,16 @@ Partial Public Class frmPesquisaN
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Blocks while another AutoHotkey64 process (an upload or a script started elsewhere) is still
+    ''' running, so two scripts never drive Secção Central at once.
+    ''' </summary>
+    Private Sub WaitForExternalScript()
+        Do While Process.GetProcessesByName("AutoHotkey64").Length > 0
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
     Private Async Function AutoTask(script As String,
                                 statusFileName As String,
                                 targetTextBox As TextBox) As Task

@@ -43,6 +43,8 @@ Partial Public Class frmPesquisaN
     Public strHeaderOutput As String
     Public configFile As StreamReader
     Public configFilePath As String
+    Public nstrnuipc As String
+    Public nstrHeaderText As String
 
     Private WithEvents BackgroundWorker1 As New BackgroundWorker
     Private fileProcessor As FileProcessor

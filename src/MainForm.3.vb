@@ -293,7 +293,7 @@ Partial Public Class MainForm
         Dim tabFound As Boolean = False
         For Each page As TabPage In TabControl.TabPages
             ' Check if the TabPage's text matches the given name
-            If page.Text.Equals(name, StringComparison.OrdinalIgnoreCase) Then
+            If TabBaseName(page.Text).Equals(TabBaseName(name), StringComparison.OrdinalIgnoreCase) Then
                 AppLogger.Info($"Found matching tab: {page.Text}")
                 tabFound = True
 

@@ -106,7 +106,7 @@ Partial Public Class MainForm
     ''' BETA: Triggers the "Save As" export for the current tab.
     ''' This is a separate button for testing purposes.
     ''' </summary>
-    Private Async Sub BetaExportButton_Click(sender As Object, e As EventArgs)
+    Private Async Sub BetaExportButton_Click(sender As Object, e As EventArgs) Handles BetaExportButton.Click
         ' Set beta mode flag
         If _isDownloadInProgress Then Return
         ' Both flags are set before the await. This method clears them only on failure, and on
@@ -136,7 +136,7 @@ Partial Public Class MainForm
 
 #Region "Form"
 
-    Private Async Sub MainForm_Load(sender As Object, e As EventArgs)
+    Private Async Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' The update check finishes before the unread-count timer starts.
         Await CheckForUpdatesAsync()
@@ -203,6 +203,7 @@ Partial Public Class MainForm
         Me.TabControl = New System.Windows.Forms.TabControl()
         Me.ToolStrip = New System.Windows.Forms.ToolStrip()
         Me.DownloadButton = New System.Windows.Forms.ToolStripButton()
+        Me.BetaExportButton = New System.Windows.Forms.ToolStripButton()
         Me.ToolStripButton1 = New System.Windows.Forms.ToolStripButton()
         Me.ToolStripButton4 = New System.Windows.Forms.ToolStripButton()
         Me.ToolStripSeparator = New System.Windows.Forms.ToolStripSeparator()
@@ -232,7 +233,7 @@ Partial Public Class MainForm
         'ToolStrip
         '
         Me.ToolStrip.Font = New System.Drawing.Font("Segoe UI", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.ToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DownloadButton, Me.ToolStripButton1, Me.ToolStripButton4, Me.ToolStripSeparator, Me.CloseTabButton, Me.RefreshButton, Me.CustasButton})
+        Me.ToolStrip.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DownloadButton, Me.BetaExportButton, Me.ToolStripButton1, Me.ToolStripButton4, Me.ToolStripSeparator, Me.CloseTabButton, Me.RefreshButton, Me.CustasButton})
         Me.ToolStrip.Location = New System.Drawing.Point(0, 24)
         Me.ToolStrip.Name = "ToolStrip"
         Me.ToolStrip.Size = New System.Drawing.Size(1079, 28)
@@ -246,6 +247,12 @@ Partial Public Class MainForm
         Me.DownloadButton.Name = "DownloadButton"
         Me.DownloadButton.Size = New System.Drawing.Size(130, 25)
         Me.DownloadButton.Text = "Exportar Email"
+        '
+        'BetaExportButton
+        '
+        Me.BetaExportButton.Name = "BetaExportButton"
+        Me.BetaExportButton.Size = New System.Drawing.Size(100, 25)
+        Me.BetaExportButton.Text = "Exportar (beta)"
         '
         'ToolStripButton1
         '
@@ -351,6 +358,7 @@ Partial Public Class MainForm
     Friend WithEvents mnuSettings As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DownloadButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BetaExportButton As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripButton1 As System.Windows.Forms.ToolStripButton
     Friend WithEvents ToolStripSeparator As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents RefreshButton As System.Windows.Forms.ToolStripButton

@@ -22,7 +22,7 @@ Public Class CustasForm
         doc.LoadHtml(htmlContent)
         For Each tr In If(doc.DocumentNode.SelectNodes("//tr"), Enumerable.Empty(Of HtmlNode)())
             Dim cells = tr.ChildNodes.Where(Function(c) c.Name = "td" OrElse c.Name = "th")
-            rows.Add(cells.Select(Function(c) Text.RegularExpressions.Regex.Replace(HtmlEntity.DeEntitize(c.InnerText), "\s+", " ").Trim()).ToArray())
+            rows.Add(cells.Select(Function(c) System.Text.RegularExpressions.Regex.Replace(HtmlEntity.DeEntitize(c.InnerText), "\s+", " ").Trim()).ToArray())
         Next
         Dim columns As Integer = Math.Max(1, rows.Select(Function(r) r.Length).DefaultIfEmpty(0).Max())
 

@@ -67,7 +67,7 @@ Partial Public Class MainForm
 
     ''' <summary>A tab title without the unread count that UpdateAllTabsUnreadCount adds.</summary>
     Private Shared Function TabBaseName(title As String) As String
-        Return Text.RegularExpressions.Regex.Replace(title, " \(\d+\)$", "")
+        Return System.Text.RegularExpressions.Regex.Replace(title, " \(\d+\)$", "")
     End Function
 
     Private Sub CloseTabButton_Click(sender As Object, e As EventArgs) Handles CloseTabButton.Click

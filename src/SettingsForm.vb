@@ -57,7 +57,8 @@ Public Class SettingsForm
 
     Private Sub RefreshDataGridView()
         dgvAccounts.Rows.Clear()
-        For Each account In accounts
+        ' A copy: Rows.Add may raise CellValueChanged (Mono does), whose handler replaces entries.
+        For Each account In accounts.ToList()
             dgvAccounts.Rows.Add(account.OpenInNewTab, account.Email)
         Next
         ' Clearing the rows changes the selection, so button states are recomputed after every

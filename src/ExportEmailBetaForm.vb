@@ -52,6 +52,43 @@ Public Class ExportEmailBetaForm
         _prefillRefs = If(refs, {})
     End Sub
 
+    ' The detection this window holds; the search in a PDF is frmPesquisaN's, as in ImportLocalPdf.
+    Public ReadOnly Property DetectedNuipc As String Implements IExportUi.DetectedNuipc
+        Get
+            Return _prefillNuipc
+        End Get
+    End Property
+
+    Public ReadOnly Property DetectedRef As String Implements IExportUi.DetectedRef
+        Get
+            Return _prefillRef
+        End Get
+    End Property
+
+    Public ReadOnly Property DetectedNuipcList As String() Implements IExportUi.DetectedNuipcList
+        Get
+            Return _prefillNuipcs
+        End Get
+    End Property
+
+    Public ReadOnly Property DetectedRefList As String() Implements IExportUi.DetectedRefList
+        Get
+            Return _prefillRefs
+        End Get
+    End Property
+
+    Public Sub ResetDetection() Implements IExportUi.ResetDetection
+        PrefillDetection("", "")
+    End Sub
+
+    Public Function DetectFromPdf(destFilePath As String) As (String, String) Implements IExportUi.DetectFromPdf
+        Dim frm = frmPesquisaN.Instance
+        Dim found = frm.DetectFromPdf(destFilePath)
+        PrefillDetection(found.Item1, found.Item2, frm.DetectedNuipcList, frm.DetectedRefList)
+        frm.ResetDetection()
+        Return found
+    End Function
+
     Protected Overrides Sub HandleMessage(action As String, message As JsonElement)
         Select Case action
             Case "loadConfig"
@@ -329,32 +366,32 @@ Public Class ExportEmailBetaForm
         Return v
     End Function
 
-    Public ReadOnly Property ExportPath As String
+    Public ReadOnly Property ExportPath As String Implements IExportUi.ExportPath
         Get
             ' Each path falls back to a built-in location when its setting is empty.
             Return If(Not String.IsNullOrEmpty(Cfg().Export), Cfg().Export, InstallationManager.TempPath)
         End Get
     End Property
 
-    Public ReadOnly Property OutputPath As String
+    Public ReadOnly Property OutputPath As String Implements IExportUi.OutputPath
         Get
             Return If(Not String.IsNullOrEmpty(Cfg().Output), Cfg().Output, "C:\_HabilusMail")
         End Get
     End Property
 
-    Public ReadOnly Property QpdfPath As String
+    Public ReadOnly Property QpdfPath As String Implements IExportUi.QpdfPath
         Get
             Return If(Not String.IsNullOrEmpty(Cfg().Qpdf), Cfg().Qpdf, InstallationManager.QpdfPath)
         End Get
     End Property
 
-    Public ReadOnly Property SkipMerge As Boolean
+    Public ReadOnly Property SkipMerge As Boolean Implements IExportUi.SkipMerge
         Get
             Return Cfg().SkipMergePDF
         End Get
     End Property
 
-    Public Function CreateHeaderInfo() As HeaderInfo
+    Public Function CreateHeaderInfo() As HeaderInfo Implements IExportUi.CreateHeaderInfo
         Dim c = Cfg()
         Return New HeaderInfo With {
             .EnableHeader = c.EnableHeader,

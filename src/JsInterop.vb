@@ -31,8 +31,8 @@ Public NotInheritable Class JsInterop
                 ' end an enclosing script block.
                 Case "<"c : sb.Append("\x3C")
                 Case ">"c : sb.Append("\x3E")
-                Case ChrW(&H2028) : sb.Append(ChrW(&H2028))
-                Case ChrW(&H2029) : sb.Append(ChrW(&H2029))
+                Case ChrW(&H2028) : sb.Append("\u2028")
+                Case ChrW(&H2029) : sb.Append("\u2029")
                 Case Else : sb.Append(c)
             End Select
         Next

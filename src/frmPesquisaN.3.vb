@@ -105,7 +105,7 @@ Partial Public Class frmPesquisaN
                 InstallationManager.QpdfPath
             }
 
-            For Each dir In directories
+            For Each dir As String In directories
                 ' CreateDirectory also creates any missing parent folders.
                 If Not Directory.Exists(dir) Then
                     Directory.CreateDirectory(dir)
@@ -163,6 +163,10 @@ Partial Public Class frmPesquisaN
 
     Private Function IExportUi_CreateHeaderInfo() As HeaderInfo Implements IExportUi.CreateHeaderInfo
         ' A new HeaderInfo is built from the form on each call.
+        Return New HeaderInfo(Me)
+    End Function
+
+    Public Function GetCurrentHeaderInfo() As HeaderInfo
         Return New HeaderInfo(Me)
     End Function
 

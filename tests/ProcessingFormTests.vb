@@ -1,7 +1,6 @@
 Imports System.Text
 
 ''' <summary>Processar Papeis Avulsos (issue 11, jobs 18a-18c) through ProcessingForm's own code.</summary>
-<Collection("Forms")>
 Public Class ProcessingFormTests
     Implements IDisposable
 
@@ -41,6 +40,27 @@ Public Class ProcessingFormTests
         Priv(form, "ImportPdfFile", pdf)
         Assert.Equal({"123/24.5ABCDE", "88/21.7T9PRT-A"}, Column("dtInput"))
         Assert.Same(Table("dtInput"), Find(Of DataGridView)(form, "DataGridView1").DataSource)
+    End Sub
+
+    <Fact> Sub J18b_EachNuipcLandsByWhatAhkResultHolds()
+        For Each nuipc In {"123/24.5PBLSB", "45/23.0T9LSB"}
+            Table("dtInput").Rows.Add(nuipc)
+        Next
+        ' The court's window answers only for 123/24.5PBLSB; for the other the stand-in's "||" stays.
+        Dim resultFile = Path.Combine(avulsos, "ahk_result.txt")
+        Dim court As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler court.Tick, Sub()
+                                   If Clipboard.GetText() = "123/24.5PBLSB" AndAlso Not File.Exists(resultFile) Then
+                                       File.WriteAllText(resultFile, "02/01/2024|Dra. Ana Sousa|1.ª Secção", Encoding.GetEncoding(1252))
+                                   End If
+                               End Sub
+        court.Start()
+        Find(Of Button)(form, "btnProcess").PerformClick()
+        Pump(Function() Find(Of Button)(form, "btnProcess").Enabled)
+        court.Dispose()
+
+        Assert.Equal({"123/24.5PBLSB|02/01/2024|Dra. Ana Sousa|1.ª Secção"}, Table("dtFound").Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)))
+        Assert.Equal({"45/23.0T9LSB"}, Column("dtNotFound"))
     End Sub
 
     <Fact> Sub J18c_ExportsNotFoundTxtAndFoundXlsx()

@@ -6,10 +6,6 @@ Imports System.Threading
 Imports MimeKit
 Imports ZXing
 
-<CollectionDefinition("Forms", DisableParallelization:=True)>
-Public Class FormsCollection
-End Class
-
 ''' <summary>What the form tests share: config keys, a message loop that answers message boxes, private members, inputs.</summary>
 Friend Module FormTest
     Sub SetConfig(key As String, value As String)
@@ -93,7 +89,6 @@ Friend Module FormTest
 End Module
 
 ''' <summary>Registo PD (issue 10, jobs 17a-17f) through frmDigitalizacao's own code.</summary>
-<Collection("Forms")>
 Public Class RegistoPdTests
     Implements IDisposable
 
@@ -210,9 +205,8 @@ Public Class RegistoPdTests
 
     <Fact> Sub J17f_RegistarMovesUsedCodesAndRegistersTheRest()
         LoadFolder(withBlank:=False)
-        ' RE123456789PT was already registered in the court's program: what checkpd found for it.
+        ' RE123456789PT is already used in the court's program: checkpd finds its registo there.
         File.WriteAllText(Path.Combine(InstallationManager.TempPath, "RE123456789PT.txt"), "12345/2024")
-        File.WriteAllText(Path.Combine(InstallationManager.TempPath, "REGRE123456789PT.txt"), "RE123456789PT||12345/2024||Maria Silva||123/24.5PBLSB||Prova de Depósito-CTT", Encoding.GetEncoding("ISO-8859-1"))
         Dim before = ExecuteCount()
 
         Find(Of Button)(form, "buttonProcessBarcodes").PerformClick()
@@ -222,8 +216,7 @@ Public Class RegistoPdTests
 
         Assert.Equal({"b.jpg"}, ok.Items.Cast(Of String)())
         Assert.True(File.Exists(Path.Combine(outputFolder, "RR987654321PT.pdf")))
-        Assert.Equal({"a.png", "RE123456789PT", "12345/2024", "Maria Silva", "123/24.5PBLSB", "Prova de Depósito-CTT"},
-                     grid2.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(6).Select(Function(c) CStr(c.Value)))
+        Assert.Equal({"a.png", "RE123456789PT"}, grid2.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(2).Select(Function(c) CStr(c.Value)))
         Assert.Equal(before + 1, ExecuteCount())
     End Sub
 

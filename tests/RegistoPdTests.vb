@@ -92,13 +92,16 @@ End Module
 Public Class RegistoPdTests
     Implements IDisposable
 
+    Private ReadOnly exportFolder As String = NewFolder("registo_export")
     Private ReadOnly outputFolder As String = NewFolder("registo_pdf")
     Private ReadOnly imagesFolder As String = NewFolder("registo_imagens")
     Private ReadOnly form As frmDigitalizacao
     Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
 
     Public Sub New()
-        SetConfig("strHeaderExport", InstallationManager.TempPath)
+        SetConfig("strHeaderExport", exportFolder) ' a folder of the user's own, not the scripts' temp folder
+        If Directory.Exists(InstallationManager.TempPath) Then Directory.Delete(InstallationManager.TempPath, True)
+        Directory.CreateDirectory(InstallationManager.TempPath) ' as the program's start makes it
         SetConfig("strHeaderOutput", outputFolder)
         frmDigitalizacao.ShowForm()
         form = frmDigitalizacao.Instance
@@ -152,7 +155,7 @@ Public Class RegistoPdTests
         Assert.Equal("RE123456789PT/", Rows("a.png"))
         Assert.Equal("RR987654321PT/", Rows("b.jpg"))
         Assert.Equal({"c.png"}, Failed)
-        Assert.True(File.Exists(Path.Combine(InstallationManager.TempPath, "b.jpg")))
+        Assert.True(File.Exists(Path.Combine(exportFolder, "b.jpg")))
         Assert.Equal("Não Detectados: 1", Find(Of Label)(form, "lblFailedCount").Text)
     End Sub
 
@@ -163,10 +166,10 @@ Public Class RegistoPdTests
         body.Attachments.Add("nota.txt", Encoding.UTF8.GetBytes("texto"))
         Dim message As New MimeMessage With {.Subject = "Devolvidos", .Body = body.ToMessageBody()}
         message.From.Add(New MailboxAddress("CTT", "ctt@example.pt"))
-        Dim emlPath = Path.Combine(InstallationManager.TempPath, "devolvidos.eml")
+        Dim emlPath = Path.Combine(exportFolder, "devolvidos.eml")
         message.WriteTo(emlPath)
 
-        form.DIGIProcessEmailContent(File.ReadAllText(emlPath), InstallationManager.TempPath)
+        form.DIGIProcessEmailContent(File.ReadAllText(emlPath), exportFolder)
 
         Assert.Equal({"a.png", "aviso.pdf"}, Rows.Keys.OrderBy(Function(k) k))
         Assert.Equal("RE123456789PT/", Rows("a.png"))

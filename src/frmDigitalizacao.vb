@@ -567,11 +567,8 @@ Public Class frmDigitalizacao
     End Sub
 
     Private Function GetConfigValue(key As String) As String
-        Dim configLines = File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "config.txt"))
-        Dim configDictionary = configLines.Select(Function(line) line.Split(New Char() {"="c}, 2)) _
-                                          .Where(Function(parts) parts.Length = 2) _
-                                          .ToDictionary(Function(parts) parts(0).Trim(), Function(parts) parts(1).Trim())
-        Return If(configDictionary.ContainsKey(key), configDictionary(key), Nothing)
+        ' Until the export form first writes config.txt, the defaults it writes there.
+        Return AppConfig.GetString(key, If(key = "strHeaderOutput", InstallationManager.HabilusMailPath, InstallationManager.TempPath))
     End Function
 
     Private Function DataGridViewRowExistsByBarcode(barcode As String) As Boolean

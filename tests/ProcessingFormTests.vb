@@ -63,6 +63,15 @@ Public Class ProcessingFormTests
         Assert.Equal({"45/23.0T9LSB"}, Column("dtNotFound"))
     End Sub
 
+    ''' <summary>ProcessarLinha's FileAppend names the file the form polls (it once named the program's temp folder).</summary>
+    <Fact> Sub ProcessarLinhaWritesWhereTheFormReads()
+        Dim resultPath = CStr(Priv(form, "GetAhkResultPath"))
+        File.Delete(resultPath)
+        Dim run = AhkScripts.ExecuteScriptAsync(AhkScripts.ProcessarLinha, 15000)
+        Pump(Function() run.IsCompleted)
+        Assert.Equal("||", File.ReadAllText(resultPath))
+    End Sub
+
     <Fact> Sub J18c_ExportsNotFoundTxtAndFoundXlsx()
         Table("dtNotFound").Rows.Add("45/23.0T9LSB")
         Table("dtFound").Rows.Add("123/24.5PBLSB", "02/01/2024", "Dra. Ana Sousa", "1.ª Secção")

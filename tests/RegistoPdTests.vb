@@ -95,7 +95,7 @@ Public Class RegistoPdTests
     Private ReadOnly exportFolder As String = NewFolder("registo_export")
     Private ReadOnly outputFolder As String = NewFolder("registo_pdf")
     Private ReadOnly imagesFolder As String = NewFolder("registo_imagens")
-    Private ReadOnly form As frmDigitalizacao
+    Private form As frmDigitalizacao
     Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
 
     Public Sub New()
@@ -221,6 +221,22 @@ Public Class RegistoPdTests
         Assert.True(File.Exists(Path.Combine(outputFolder, "RR987654321PT.pdf")))
         Assert.Equal({"a.png", "RE123456789PT"}, grid2.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(2).Select(Function(c) CStr(c.Value)))
         Assert.Equal(before + 1, ExecuteCount())
+    End Sub
+
+    ''' <summary>A new user opens Registo PD before the export form has first written config.txt: the defaults it would write are used.</summary>
+    <Fact> Sub RegistoPdWorksBeforeConfigTxtExists()
+        Dim saved = File.ReadAllText(AppConfig.ConfigFilePath)
+        form.Close()
+        File.Delete(AppConfig.ConfigFilePath)
+        Try
+            frmDigitalizacao.ShowForm()
+            form = frmDigitalizacao.Instance
+            LoadFolder(withBlank:=False)
+            Assert.Equal("Anexos: 2", Find(Of Label)(form, "lblAttachmentsCount").Text)
+            Assert.True(File.Exists(Path.Combine(InstallationManager.TempPath, "b.jpg")))
+        Finally
+            File.WriteAllText(AppConfig.ConfigFilePath, saved)
+        End Try
     End Sub
 
     Private Shared Function ExecuteCount() As Integer

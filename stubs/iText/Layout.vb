@@ -34,7 +34,16 @@ Namespace iText.IO.Image
 
     Public NotInheritable Class ImageDataFactory
         Public Shared Function Create(filename As String) As ImageData
-            Return New ImageData With {.Bytes = File.ReadAllBytes(filename)}
+            ' PDFsharp reads only some PNG kinds (not 8-bit grey, as scanners write): every image is
+            ' redrawn as a 32-bit bitmap and handed on as PNG.
+            Dim png As New MemoryStream()
+            Using source As New System.Drawing.Bitmap(filename), bmp As New System.Drawing.Bitmap(source.Width, source.Height)
+                Using g = System.Drawing.Graphics.FromImage(bmp)
+                    g.DrawImage(source, 0, 0, source.Width, source.Height)
+                End Using
+                bmp.Save(png, System.Drawing.Imaging.ImageFormat.Png)
+            End Using
+            Return New ImageData With {.Bytes = png.ToArray()}
         End Function
     End Class
 End Namespace

@@ -25,7 +25,7 @@ Public Class ConverterEmail
         ' Check if we're handling an existing PDF (Digitalizacao workflow)
         If headerInfo.IsDigitalizacao Then
             Dim directoryPath As String = IO.Path.GetDirectoryName(mailPath)
-            Dim pdfFiles = Directory.GetFiles(directoryPath, "*.pdf")
+            Dim pdfFiles = Directory.GetFiles(directoryPath).Where(Function(f) IO.Path.GetExtension(f).ToLower() = ".pdf").ToArray()
             If pdfFiles.Length > 0 Then
                 Dim existingPdfPath = pdfFiles(0)
                 AppLogger.Info($"Found PDF file: {existingPdfPath}")

@@ -1089,7 +1089,7 @@ Public Class EmailContentProcessor
         ' The search is recursive, so .eml files in any subfolder are also picked up. Each
         ' file is processed and then deleted; one that fails to load or process stays on disk,
         ' and the loop moves on.
-        Dim embeddedEmlFiles As String() = Directory.GetFiles(outputFolder, "*.eml", SearchOption.AllDirectories)
+        Dim embeddedEmlFiles As String() = Directory.GetFiles(outputFolder, "*", SearchOption.AllDirectories).Where(Function(f) Path.GetExtension(f).ToLower() = ".eml").ToArray()
         For Each emlFile As String In embeddedEmlFiles
             Try
                 AppLogger.Info($"Processing embedded EML file: {emlFile}")

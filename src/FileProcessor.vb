@@ -274,7 +274,7 @@ Public Class FileProcessor
             End If
         Next
 
-        For Each pdfFile As String In Directory.GetFiles(directoryPath, "*.pdf")
+        For Each pdfFile As String In Directory.GetFiles(directoryPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf")
             Dim destPath As String = Path.Combine(mainDir, Path.GetFileName(pdfFile))
             Try
                 ' Existing PDFs are never overwritten. A clash on "a.pdf" becomes "a (1).pdf",
@@ -406,7 +406,7 @@ Public Class FileProcessor
             AppLogger.Info($"Input folder: {strFolderPath}")
             AppLogger.Info($"Output folder: {outputFolderPath}")
 
-            Dim pdfFiles() As String = Directory.GetFiles(strFolderPath, "*.pdf")
+            Dim pdfFiles() As String = Directory.GetFiles(strFolderPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf").OrderBy(Function(f) f, StringComparer.OrdinalIgnoreCase).ToArray()
             AppLogger.Info($"Found {pdfFiles.Length} PDF files")
 
             If pdfFiles.Length = 0 Then
@@ -769,7 +769,7 @@ Public Class FileProcessor
             Dim firstFilePath = Path.Combine(outputFolderPath, fileName)
 
             ' Get all PDFs in the input folder
-            Dim pdfFiles As String() = Directory.GetFiles(inputFolderPath, "*.pdf")
+            Dim pdfFiles As String() = Directory.GetFiles(inputFolderPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf").OrderBy(Function(f) f, StringComparer.OrdinalIgnoreCase).ToArray()
 
             If pdfFiles.Length > 0 Then
                 ' Copy each PDF file to the output folder with appropriate naming
@@ -856,8 +856,8 @@ Public Class FileProcessor
         Finally
             ' The COM references are released and the GC forced so the Outlook objects created
             ' here are freed now, not at some later collection.
-            If mail IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(mail)
-            If outlookApp IsNot Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookApp)
+            If mail IsNot Nothing Then ConverterExcel.SafeReleaseComObject(mail)
+            If outlookApp IsNot Nothing Then ConverterExcel.SafeReleaseComObject(outlookApp)
             GC.Collect()
             GC.WaitForPendingFinalizers()
         End Try

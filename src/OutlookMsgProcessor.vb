@@ -65,7 +65,7 @@ Public Class OutlookMsgProcessor
             ' Runs on success and on failure; the shared Application stays alive until
             ' CleanupOutlookApp.
             If outlookMsg IsNot Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(outlookMsg)
+                ConverterExcel.SafeReleaseComObject(outlookMsg)
             End If
         End Try
     End Function

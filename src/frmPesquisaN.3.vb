@@ -105,7 +105,7 @@ Partial Public Class frmPesquisaN
                 InstallationManager.QpdfPath
             }
 
-            For Each dir In directories
+            For Each dir As String In directories
                 ' CreateDirectory also creates any missing parent folders.
                 If Not Directory.Exists(dir) Then
                     Directory.CreateDirectory(dir)

@@ -1,0 +1,146 @@
+Imports System.Reflection
+Imports System.Threading
+Imports MimeKit
+Imports PdfSharp.Pdf.IO
+
+''' <summary>
+''' Jobs 12-16: the export window (frmPesquisaN) and the pipeline behind it, driven through the
+''' program's own handlers on a Windows Forms thread. Message boxes the handlers show are answered.
+''' </summary>
+<Collection("UI")>
+Public Class ExportTests
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "exporttests_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _export As String = Path.Combine(_dir, "export")
+    Private ReadOnly _output As String = Path.Combine(_dir, "output")
+    Private ReadOnly _messages As New List(Of String)
+
+    Public Sub New()
+        Directory.CreateDirectory(_export)
+        Directory.CreateDirectory(_output)
+        Directory.CreateDirectory(InstallationManager.ConfigPath)
+        File.WriteAllText(Path.Combine(InstallationManager.ConfigPath, "regex_nuipc.txt"), "\b\d{1,6}/\d{2}\.\d[A-Z]{4,6}\b")
+        File.WriteAllText(Path.Combine(InstallationManager.ConfigPath, "regex_ref.txt"), "\b9\d{8}\b")
+    End Sub
+
+    ' ---- helpers ------------------------------------------------------------------------------
+
+    ''' <summary>Runs body on an STA thread with a message loop; dialogs that open are answered.</summary>
+    Private Sub OnUi(body As Func(Of frmPesquisaN, Task), Optional show As Boolean = False)
+        Dim failure As Exception = Nothing
+        Dim t As New Thread(
+            Sub()
+                Dim form As New frmPesquisaN()
+                CType(form.Controls.Find("txtStrHeaderExport", True)(0), TextBox).Text = _export
+                CType(form.Controls.Find("txtStrHeaderOutput", True)(0), TextBox).Text = _output
+                Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
+                AddHandler answer.Tick, Sub() AnswerDialogs(form)
+                answer.Start()
+                Dim start As New System.Windows.Forms.Timer With {.Interval = 10}
+                AddHandler start.Tick, Async Sub()
+                                           start.Stop()
+                                           Try
+                                               If show Then form.Show()
+                                               Await body(form)
+                                           Catch ex As Exception
+                                               failure = ex
+                                           Finally
+                                               answer.Stop()
+                                               If Not form.IsDisposed Then form.Dispose()
+                                               Application.ExitThread()
+                                           End Try
+                                       End Sub
+                start.Start()
+                Application.Run()
+            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        Assert.True(t.Join(TimeSpan.FromMinutes(3)), "UI thread did not finish")
+        If failure IsNot Nothing Then Throw New Exception("UI body failed", failure)
+    End Sub
+
+    ''' <summary>Message boxes are answered Yes/OK and recorded; the password prompt gets "segredo".</summary>
+    Private Sub AnswerDialogs(main As Form)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f Is main OrElse Not f.Visible Then Continue For
+            If TypeOf f Is PasswordPromptForm Then
+                CType(f, PasswordPromptForm).Password = "segredo"
+                f.DialogResult = DialogResult.OK
+            ElseIf f.GetType().Name.Contains("MessageBox") Then
+                _messages.Add(String.Join(" | ", AllControls(f).Select(Function(c) c.Text)))
+                Dim yes = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
+                f.DialogResult = If(yes IsNot Nothing, DialogResult.Yes, DialogResult.OK)
+            End If
+        Next
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
+    Private Shared Function Ctl(Of T As Control)(form As Form, name As String) As T
+        Return CType(form.Controls.Find(name, True)(0), T)
+    End Function
+
+    ''' <summary>Raises the control's event the way a user does, so the Handles join is exercised.</summary>
+    Private Shared Sub Raise(c As Control, onMethod As String, args As EventArgs)
+        c.GetType().GetMethod(onMethod, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
+    End Sub
+
+    Private Shared Sub Click(form As Form, name As String)
+        Raise(form.Controls.Find(name, True)(0), "OnClick", EventArgs.Empty)
+    End Sub
+
+    ''' <summary>A one-page PDF with the given text, written through the program's iText API.</summary>
+    Private Shared Sub MakePdf(path As String, text As String)
+        Using w As New iText.Kernel.Pdf.PdfWriter(path)
+            Using pdf As New iText.Kernel.Pdf.PdfDocument(w)
+                Dim doc As New iText.Layout.Document(pdf)
+                doc.Add(New iText.Layout.Element.Paragraph(text))
+                doc.Close()
+            End Using
+        End Using
+    End Sub
+
+    Private Shared Function Mail(subject As String, body As BodyBuilder) As MimeMessage
+        Dim m As New MimeMessage With {.Subject = subject, .Body = body.ToMessageBody()}
+        m.From.Add(New MailboxAddress("Tribunal", "t@x.pt"))
+        m.To.Add(New MailboxAddress("Secção", "s@x.pt"))
+        Return m
+    End Function
+
+    Private Shared Function PdfText(path As String) As String
+        Using d = UglyToad.PdfPig.PdfDocument.Open(path)
+            Return String.Join(" ", d.GetPages().Select(Function(p) p.Text))
+        End Using
+    End Function
+
+    ' ---- job 12 ------------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Job12_EmailContent_SavesPartsUnpacksEmbeddedAndDetects()
+        Dim pdfPath = Path.Combine(_dir, "oficio.pdf")
+        MakePdf(pdfPath, "Oficio com a referencia 912345678 do registo")
+        Dim inner As New BodyBuilder With {.TextBody = "Mensagem reencaminhada sobre 77/23.1TELSB"}
+        inner.Attachments.Add("nota.txt", System.Text.Encoding.UTF8.GetBytes("nota interna"))
+        Dim innerMsg = Mail("interior", inner)
+        Dim outer As New BodyBuilder With {.HtmlBody = "<html><body><p>Processo n.º 123/24.5JAPRT</p></body></html>"}
+        outer.Attachments.Add(pdfPath)
+        outer.Attachments.Add(New MessagePart With {.Message = innerMsg})
+        Dim msg = Mail("Pedido", outer)
+        Dim eml = Path.Combine(_export, "download.eml")
+        msg.WriteTo(eml)
+
+        OnUi(Function(form)
+                 Dim processor As New EmailContentProcessor(form)
+                 processor.ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
+                 Dim names = Directory.GetFiles(_export).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray()
+                 Assert.Equal({"001-email.mht", "02-oficio.pdf", "999-MSG_email.mht", "9999-MSG_nota.txt"}, names)
+                 Assert.Contains("123/24.5JAPRT", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
+                 Assert.Equal({"123/24.5JAPRT", "77/23.1TELSB"}, form.DetectedNuipcList.OrderBy(Function(s) s).ToArray())
+                 Assert.Equal({"912345678"}, form.DetectedRefList)
+                 Assert.Equal("123/24.5JAPRT", form.DetectedNuipc)
+                 Assert.Equal("912345678", form.DetectedRef)
+                 Return Task.CompletedTask
+             End Function)
+    End Sub
+End Class

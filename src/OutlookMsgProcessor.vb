@@ -174,7 +174,7 @@ Public Class OutlookMsgProcessor
     Public Shared Sub CleanupOutlookApp()
         If _outlookApp IsNot Nothing Then
             _outlookApp.Quit()
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(_outlookApp)
+            ConverterExcel.SafeReleaseComObject(_outlookApp)
             ' Clearing the field makes the next OutlookApp access start a new instance.
             _outlookApp = Nothing
         End If

@@ -18,8 +18,16 @@ Public Class ExportTests
         Directory.CreateDirectory(_export)
         Directory.CreateDirectory(_output)
         Directory.CreateDirectory(InstallationManager.ConfigPath)
-        File.WriteAllText(Path.Combine(InstallationManager.ConfigPath, "regex_nuipc.txt"), "\b\d{1,6}/\d{2}\.\d[A-Z]{4,6}\b")
-        File.WriteAllText(Path.Combine(InstallationManager.ConfigPath, "regex_ref.txt"), "\b9\d{8}\b")
+        ' The runner shadow-copies the program, so its bin\Resources comes from the test output folder.
+        Dim resources = Path.Combine(Path.GetDirectoryName(New Uri(GetType(ExportTests).Assembly.CodeBase).LocalPath), "bin", "Resources")
+        Directory.CreateDirectory(InstallationManager.ResourcesPath)
+        For Each f In Directory.GetFiles(resources)
+            File.Copy(f, Path.Combine(InstallationManager.ResourcesPath, Path.GetFileName(f)), True)
+        Next
+        ' The program's own pattern files, as its start copies them from bin\Resources.
+        For Each name In {"regex_nuipc.txt", "regex_ref.txt", "f7alertas.txt"}
+            File.Copy(Path.Combine(InstallationManager.ResourcesPath, name), Path.Combine(InstallationManager.ConfigPath, name), True)
+        Next
     End Sub
 
     ' ---- helpers ------------------------------------------------------------------------------

@@ -13,6 +13,7 @@ Public Class ExportTests
     Private ReadOnly _export As String = Path.Combine(_dir, "export")
     Private ReadOnly _output As String = Path.Combine(_dir, "output")
     Private ReadOnly _messages As New List(Of String)
+    Private _pickFile As String
 
     Public Sub New()
         Directory.CreateDirectory(_export)
@@ -37,7 +38,8 @@ Public Class ExportTests
         Dim failure As Exception = Nothing
         Dim t As New Thread(
             Sub()
-                Dim form As New frmPesquisaN()
+                If show Then frmPesquisaN.ShowForm()
+                Dim form = frmPesquisaN.Instance
                 CType(form.Controls.Find("txtStrHeaderExport", True)(0), TextBox).Text = _export
                 CType(form.Controls.Find("txtStrHeaderOutput", True)(0), TextBox).Text = _output
                 Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
@@ -47,7 +49,6 @@ Public Class ExportTests
                 AddHandler start.Tick, Async Sub()
                                            start.Stop()
                                            Try
-                                               If show Then form.Show()
                                                Await body(form)
                                            Catch ex As Exception
                                                failure = ex
@@ -73,6 +74,11 @@ Public Class ExportTests
             If TypeOf f Is PasswordPromptForm Then
                 CType(f, PasswordPromptForm).Password = "segredo"
                 f.DialogResult = DialogResult.OK
+            ElseIf _pickFile IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
+                ' Mono's file dialog: the editable combo takes the file name, then Open.
+                AllControls(f).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = _pickFile
+                _pickFile = Nothing
+                AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
             ElseIf f.GetType().Name.Contains("MessageBox") Then
                 _messages.Add(String.Join(" | ", AllControls(f).Select(Function(c) c.Text)))
                 Dim yes = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
@@ -108,6 +114,14 @@ Public Class ExportTests
             End Using
         End Using
     End Sub
+
+    Private Shared Async Function Until(condition As Func(Of Boolean), Optional seconds As Integer = 60) As Task
+        Dim limit = Date.Now.AddSeconds(seconds)
+        While Not condition()
+            If Date.Now > limit Then Throw New TimeoutException("condition not reached")
+            Await Task.Delay(100)
+        End While
+    End Function
 
     Private Shared Function Mail(subject As String, body As BodyBuilder) As MimeMessage
         Dim m As New MimeMessage With {.Subject = subject, .Body = body.ToMessageBody()}
@@ -150,5 +164,25 @@ Public Class ExportTests
                  Assert.Equal("912345678", form.DetectedRef)
                  Return Task.CompletedTask
              End Function)
+    End Sub
+
+    <Fact>
+    Public Sub Job14_LocalPdf_CopiedDetectedStampedShown()
+        Dim picked = Path.Combine(_dir, "Digitalizado.pdf")
+        MakePdf(picked, "Auto de noticia 55/24.0PBPRT com a referencia 911122233")
+        _pickFile = picked
+        OnUi(Async Function(form)
+                 Click(form, "btnLocalFolder")
+                 Dim tabs = Ctl(Of TabControl)(form, "TabControl1")
+                 Await Until(Function() tabs.SelectedTab.Name = "TabPage6")
+                 Dim copy = Path.Combine(_export, "Digitalizado.pdf")
+                 Assert.Equal("MIME-Version: 1.0", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
+                 Assert.True(Ctl(Of RadioButton)(form, "rdoDigitalizacao").Checked)
+                 Assert.Equal(("55/24.0PBPRT", "911122233"), (form.DetectedNuipc, form.DetectedRef))
+                 Dim text = PdfText(copy)
+                 Assert.Contains($"Data: {Date.Now:dd-MM-yyyy}", text)
+                 Assert.Contains("Existe Suporte Fisico", text)
+                 Assert.Contains("Auto de noticia", text)
+             End Function, show:=True)
     End Sub
 End Class

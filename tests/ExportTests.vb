@@ -22,7 +22,7 @@ Public Class ExportTests
         ' The runner shadow-copies the program, so its bin\Resources comes from the test output folder.
         Dim resources = Path.Combine(Path.GetDirectoryName(New Uri(GetType(ExportTests).Assembly.CodeBase).LocalPath), "bin", "Resources")
         Directory.CreateDirectory(InstallationManager.ResourcesPath)
-        For Each f In Directory.GetFiles(resources)
+        For Each f In Directory.GetFiles(resources).Where(Function(x) resources <> InstallationManager.ResourcesPath)
             File.Copy(f, Path.Combine(InstallationManager.ResourcesPath, Path.GetFileName(f)), True)
         Next
         ' The program's own pattern files, as its start copies them from bin\Resources.
@@ -163,6 +163,63 @@ Public Class ExportTests
                  Assert.Equal("123/24.5JAPRT", form.DetectedNuipc)
                  Assert.Equal("912345678", form.DetectedRef)
                  Return Task.CompletedTask
+             End Function)
+    End Sub
+
+    ' ---- job 13 ------------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Job13_Export_MergesEveryPartInOrderWithHeaderBookmarksAndMails()
+        Dim att = Path.Combine(_dir, "anexos")
+        Directory.CreateDirectory(att)
+        Using d = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(Path.Combine(att, "requerimento.docx"), DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
+            d.AddMainDocumentPart().Document = New DocumentFormat.OpenXml.Wordprocessing.Document(New DocumentFormat.OpenXml.Wordprocessing.Body(
+                New DocumentFormat.OpenXml.Wordprocessing.Paragraph(New DocumentFormat.OpenXml.Wordprocessing.Run(New DocumentFormat.OpenXml.Wordprocessing.Text("Requerimento de junção")))))
+        End Using
+        Using wb As New ClosedXML.Excel.XLWorkbook()
+            wb.AddWorksheet("Folha").Cell(1, 1).Value = "Montante"
+            wb.SaveAs(Path.Combine(att, "folha.xlsx"))
+        End Using
+        File.WriteAllText(Path.Combine(att, "tabela.csv"), "Nome;Valor" & vbLf & "Custas;102")
+        Using bmp As New Drawing.Bitmap(120, 60)
+            bmp.Save(Path.Combine(att, "foto.jpg"), Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+        MakePdf(Path.Combine(att, "oficio.pdf"), "Oficio anexo")
+        Dim body As New BodyBuilder With {.HtmlBody = "<p>Segue em anexo.</p>"}
+        For Each name In {"requerimento.docx", "folha.xlsx", "tabela.csv", "foto.jpg", "oficio.pdf"}
+            body.Attachments.Add(Path.Combine(att, name))
+        Next
+        Dim eml = Path.Combine(_export, "download.eml")
+        Mail("Envio", body).WriteTo(eml)
+
+        OnUi(Async Function(form)
+                 Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
+                 Ctl(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 2024-7"
+                 Ctl(Of TextBox)(form, "txtstrGroupEmail").Text = "grupo@tribunal.pt"
+                 Dim processor As New FileProcessor(form)
+                 Dim merged = Await processor.SaveAndMergeEmailsAsync()
+
+                 Assert.Equal(Path.Combine(_output, "REG 2024-7.pdf"), merged)
+                 Using pdf = PdfReader.Open(merged, PdfDocumentOpenMode.Import)
+                     Assert.Equal({"001-email", "02-requerimento", "03-folha", "04-tabela", "05-foto", "06-oficio"},
+                                  pdf.Outlines.Select(Function(o) o.Title).ToArray())
+                     Assert.Equal(6, pdf.PageCount)
+                 End Using
+                 Dim text = PdfText(merged)
+                 For Each part In {"Registo de Entrada", "Referência: REG 2024-7", "Segue em anexo", "Requerimento de junção", "Montante", "Custas", "Oficio anexo"}
+                     Assert.Contains(part, text)
+                 Next
+                 Dim bar = AllControls(form).OfType(Of VerticalProgressBar)().Single()
+                 Assert.Equal((6, 6, False), (bar.Value, bar.Maximum, bar.Visible))
+
+                 Dim outbox = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "outbox")
+                 Dim before = If(Directory.Exists(outbox), Directory.GetFiles(outbox).Length, 0)
+                 processor.EmailPDF(merged, "REG 2024-7")
+                 Dim sent = MimeMessage.Load(Directory.GetFiles(outbox).OrderBy(Function(f) File.GetLastWriteTime(f)).Last())
+                 Assert.Equal(before + 1, Directory.GetFiles(outbox).Length)
+                 Assert.Equal("grupo@tribunal.pt", sent.To.Mailboxes.Single().Address)
+                 Assert.StartsWith("REG 2024-7 - ", sent.Subject)
+                 Assert.Equal("REG 2024-7.pdf", sent.Attachments.OfType(Of MimePart)().Single().FileName)
              End Function)
     End Sub
 

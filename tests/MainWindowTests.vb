@@ -18,7 +18,12 @@ Public Class MainWindowTests
         Dim thread As New Thread(
             Sub()
                 Try
-                    SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                    ' Mono's WindowsFormsSynchronizationContext posts to the first thread that made one, so
+                    ' a later test thread would never resume after an Await: this one posts to its own.
+                    WindowsFormsSynchronizationContext.AutoInstall = False
+                    Dim parking As New Control()
+                    parking.CreateControl()
+                    SynchronizationContext.SetSynchronizationContext(New ThreadContext(parking))
                     Dim seen As New HashSet(Of Form)
                     Dim timer As New Windows.Forms.Timer With {.Interval = 100}
                     AddHandler timer.Tick,
@@ -43,12 +48,31 @@ Public Class MainWindowTests
                     task.GetAwaiter().GetResult()
                 Catch ex As Exception
                     failure = ex
+                Finally
+                    WindowsFormsSynchronizationContext.AutoInstall = True
                 End Try
             End Sub)
         thread.SetApartmentState(ApartmentState.STA)
         thread.Start() : thread.Join()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
+
+    Private Class ThreadContext
+        Inherits SynchronizationContext
+        Private ReadOnly parking As Control
+        Public Sub New(parking As Control)
+            Me.parking = parking
+        End Sub
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            parking.BeginInvoke(d, state)
+        End Sub
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            parking.Invoke(d, state)
+        End Sub
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
 
     Private Shared Async Function Until(condition As Func(Of Boolean), Optional ms As Integer = 20000) As Task(Of Boolean)
         Dim watch = Diagnostics.Stopwatch.StartNew()
@@ -296,8 +320,8 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub Job11_UpdateFoundDownloadedAndStarted()
-        ' The package: a small managed program, which Mono starts as Windows would.
-        Dim package = Path.Combine(Path.GetDirectoryName(GetType(MainForm).Assembly.Location), "bin", "Resources", "AutoHotkey64.exe")
+        ' The package: a small managed program of Mono's that exits quietly; Mono starts it as Windows would.
+        Dim package = Path.Combine(Path.GetDirectoryName(GetType(Object).Assembly.Location), "mono-shlib-cop.exe")
         File.Copy(package, Path.Combine(Work, "Instalar.exe"), True)
         Dim feed = Fixture("update.json", "{""Version"": ""99.0.0"", ""DownloadUrl"": ""Instalar.exe"", ""Changelog"": [""Custas em PDF"", ""Separadores""]}")
         Setup("joao.silva@tribunais.org.pt", {}, $"update_url={New Uri(feed).AbsoluteUri}")

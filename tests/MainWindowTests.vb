@@ -248,6 +248,36 @@ Public Class MainWindowTests
              End Function)
     End Sub
 
+    <Fact>
+    Public Sub ExportarEmail_WithNoMessageOpen_SaysSoAndFreesTheButtons()
+        Setup("joao.silva@tribunais.org.pt", {})
+        OnUi(Async Function()
+                 Dim f = Await StartMain(1)
+                 ClickItem(f, "DownloadButton")
+                 Assert.True(Await Until(Function() captions.Count = 1))
+                 ClickItem(f, "BetaExportButton")
+                 Assert.True(Await Until(Function() captions.Count = 2))
+                 Assert.Equal({"Erro", "Erro"}, captions)
+                 Assert.False(CBool(Member(f, "_isDownloadInProgress")) OrElse CBool(Member(f, "_betaMode")))
+                 f.Dispose()
+             End Function)
+    End Sub
+
+    <Fact>
+    Public Sub PageAskingForANewWindow_OpensItInANewTab()
+        Setup("joao.silva@tribunais.org.pt", {})
+        OnUi(Async Function()
+                 Dim f = Await StartMain(1)
+                 Dim core = View(f, 0).CoreWebView2
+                 Dim args As New CoreWebView2NewWindowRequestedEventArgs With {.Uri = "https://www.citius.mj.pt/portal/"}
+                 CType(GetType(CoreWebView2).GetField("NewWindowRequestedEvent", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(core), [Delegate]).DynamicInvoke(core, args)
+                 Assert.True(args.Handled)
+                 Assert.True(Await Until(Function() Tabs(f).TabCount = 2 AndAlso View(f, 1).CoreWebView2?.Source = args.Uri))
+                 Assert.Equal("www.citius.mj.pt", Titles(f)(1))
+                 f.Dispose()
+             End Function)
+    End Sub
+
     Private Const Email As String =
         "From: ministerio@tribunais.org.pt" & vbCrLf & "To: seccao@tribunais.org.pt" & vbCrLf &
         "Subject: Processo 1234/24.5PBLSB" & vbCrLf & "MIME-Version: 1.0" & vbCrLf &

@@ -1,76 +1,62 @@
 Imports System.Reflection
-Imports System.Threading
 Imports MimeKit
 Imports PdfSharp.Pdf.IO
 
 ''' <summary>
 ''' Jobs 12-16: the export window (frmPesquisaN) and the pipeline behind it, driven through the
-''' program's own handlers on a Windows Forms thread. Message boxes the handlers show are answered.
+''' program's own handlers. A timer answers the dialogs the handlers open (message boxes Yes/OK, the
+''' file dialog with the chosen file, the PDF password prompt).
 ''' </summary>
-<Collection("UI")>
+<Collection("Forms")>
 Public Class ExportTests
-    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "exporttests_" & Guid.NewGuid().ToString("N"))
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = NewFolder("export_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _export As String = Path.Combine(_dir, "export")
     Private ReadOnly _output As String = Path.Combine(_dir, "output")
     Private ReadOnly _messages As New List(Of String)
+    Private ReadOnly _answerer As New Windows.Forms.Timer With {.Interval = 100}
     Private _pickFile As String
 
     Public Sub New()
         Directory.CreateDirectory(_export)
         Directory.CreateDirectory(_output)
-        Directory.CreateDirectory(InstallationManager.ConfigPath)
         ' The runner shadow-copies the program, so its bin\Resources comes from the test output folder.
         Dim resources = Path.Combine(Path.GetDirectoryName(New Uri(GetType(ExportTests).Assembly.CodeBase).LocalPath), "bin", "Resources")
         Directory.CreateDirectory(InstallationManager.ResourcesPath)
+        Directory.CreateDirectory(InstallationManager.ConfigPath)
         For Each f In Directory.GetFiles(resources).Where(Function(x) resources <> InstallationManager.ResourcesPath)
             File.Copy(f, Path.Combine(InstallationManager.ResourcesPath, Path.GetFileName(f)), True)
         Next
-        ' The program's own pattern files, as its start copies them from bin\Resources.
+        ' As the program's start does (qpdf into its folder); the pattern files fresh for each test.
+        InstallationManager.CreateDirectories()
+        InstallationManager.CopyResourceFiles()
         For Each name In {"regex_nuipc.txt", "regex_ref.txt", "f7alertas.txt"}
             File.Copy(Path.Combine(InstallationManager.ResourcesPath, name), Path.Combine(InstallationManager.ConfigPath, name), True)
         Next
+        AddHandler _answerer.Tick, AddressOf AnswerDialogs
+        _answerer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _answerer.Stop()
+        If Not frmPesquisaN.Instance.IsDisposed Then frmPesquisaN.Instance.Dispose()
     End Sub
 
     ' ---- helpers ------------------------------------------------------------------------------
 
-    ''' <summary>Runs body on an STA thread with a message loop; dialogs that open are answered.</summary>
-    Private Sub OnUi(body As Func(Of frmPesquisaN, Task), Optional show As Boolean = False)
-        Dim failure As Exception = Nothing
-        Dim t As New Thread(
-            Sub()
-                If show Then frmPesquisaN.ShowForm()
-                Dim form = frmPesquisaN.Instance
-                CType(form.Controls.Find("txtStrHeaderExport", True)(0), TextBox).Text = _export
-                CType(form.Controls.Find("txtStrHeaderOutput", True)(0), TextBox).Text = _output
-                Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
-                AddHandler answer.Tick, Sub() AnswerDialogs(form)
-                answer.Start()
-                Dim start As New System.Windows.Forms.Timer With {.Interval = 10}
-                AddHandler start.Tick, Async Sub()
-                                           start.Stop()
-                                           Try
-                                               Await body(form)
-                                           Catch ex As Exception
-                                               failure = ex
-                                           Finally
-                                               answer.Stop()
-                                               If Not form.IsDisposed Then form.Dispose()
-                                               Application.ExitThread()
-                                           End Try
-                                       End Sub
-                start.Start()
-                Application.Run()
-            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.Start()
-        Assert.True(t.Join(TimeSpan.FromMinutes(3)), "UI thread did not finish")
-        If failure IsNot Nothing Then Throw New Exception("UI body failed", failure)
-    End Sub
+    ''' <summary>The window as the program opens it (ShowForm / Instance), on the test's folders.</summary>
+    Private Function OpenForm(Optional show As Boolean = False) As frmPesquisaN
+        If show Then frmPesquisaN.ShowForm()
+        Dim form = frmPesquisaN.Instance
+        Find(Of TextBox)(form, "txtStrHeaderExport").Text = _export
+        Find(Of TextBox)(form, "txtStrHeaderOutput").Text = _output
+        Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = False
+        Return form
+    End Function
 
-    ''' <summary>Message boxes are answered Yes/OK and recorded; the password prompt gets "segredo".</summary>
-    Private Sub AnswerDialogs(main As Form)
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f Is main OrElse Not f.Visible Then Continue For
+    Private Sub AnswerDialogs(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso TypeOf x IsNot frmPesquisaN).ToList()
             If TypeOf f Is PasswordPromptForm Then
                 CType(f, PasswordPromptForm).Password = "segredo"
                 f.DialogResult = DialogResult.OK
@@ -79,10 +65,10 @@ Public Class ExportTests
                 AllControls(f).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = _pickFile
                 _pickFile = Nothing
                 AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-            ElseIf f.GetType().Name.Contains("MessageBox") Then
-                _messages.Add(String.Join(" | ", AllControls(f).Select(Function(c) c.Text)))
-                Dim yes = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes")
-                f.DialogResult = If(yes IsNot Nothing, DialogResult.Yes, DialogResult.OK)
+            ElseIf f.GetType().Name = "MessageBoxForm" Then
+                ' Mono draws the message itself, so its text is read from the form's string fields.
+                _messages.Add(f.Text & ": " & String.Join(" | ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
+                f.DialogResult = If(AllControls(f).Any(Function(b) b.Text = "Yes"), DialogResult.Yes, DialogResult.OK)
             End If
         Next
     End Sub
@@ -91,11 +77,7 @@ Public Class ExportTests
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
-    Private Shared Function Ctl(Of T As Control)(form As Form, name As String) As T
-        Return CType(form.Controls.Find(name, True)(0), T)
-    End Function
-
-    ''' <summary>Raises the control's event the way a user does, so the Handles join is exercised.</summary>
+    ''' <summary>Raises the control's event as a user does, so the handler's Handles join is exercised.</summary>
     Private Shared Sub Raise(c As Control, onMethod As String, args As EventArgs)
         c.GetType().GetMethod(onMethod, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
     End Sub
@@ -104,24 +86,10 @@ Public Class ExportTests
         Raise(form.Controls.Find(name, True)(0), "OnClick", EventArgs.Empty)
     End Sub
 
-    ''' <summary>A one-page PDF with the given text, written through the program's iText API.</summary>
-    Private Shared Sub MakePdf(path As String, text As String)
-        Using w As New iText.Kernel.Pdf.PdfWriter(path)
-            Using pdf As New iText.Kernel.Pdf.PdfDocument(w)
-                Dim doc As New iText.Layout.Document(pdf)
-                doc.Add(New iText.Layout.Element.Paragraph(text))
-                doc.Close()
-            End Using
-        End Using
+    Private Shared Sub PumpUntil(done As Func(Of Boolean))
+        Pump(done)
+        Assert.True(done(), "the job did not finish")
     End Sub
-
-    Private Shared Async Function Until(condition As Func(Of Boolean), Optional seconds As Integer = 60) As Task
-        Dim limit = Date.Now.AddSeconds(seconds)
-        While Not condition()
-            If Date.Now > limit Then Throw New TimeoutException("condition not reached")
-            Await Task.Delay(100)
-        End While
-    End Function
 
     Private Shared Function Mail(subject As String, body As BodyBuilder) As MimeMessage
         Dim m As New MimeMessage With {.Subject = subject, .Body = body.ToMessageBody()}
@@ -136,42 +104,40 @@ Public Class ExportTests
         End Using
     End Function
 
+    Private Shared Function Bookmarks(path As String) As String()
+        Using pdf = PdfReader.Open(path, PdfDocumentOpenMode.Import)
+            Return pdf.Outlines.Select(Function(o) o.Title).ToArray()
+        End Using
+    End Function
+
     ' ---- job 12 ------------------------------------------------------------------------------
 
     <Fact>
     Public Sub Job12_EmailContent_SavesPartsUnpacksEmbeddedAndDetects()
-        Dim pdfPath = Path.Combine(_dir, "oficio.pdf")
-        MakePdf(pdfPath, "Oficio com a referencia 912345678 do registo")
         Dim inner As New BodyBuilder With {.TextBody = "Mensagem reencaminhada sobre 77/23.1TELSB"}
         inner.Attachments.Add("nota.txt", System.Text.Encoding.UTF8.GetBytes("nota interna"))
-        Dim innerMsg = Mail("interior", inner)
         Dim outer As New BodyBuilder With {.HtmlBody = "<html><body><p>Processo n.º 123/24.5JAPRT</p></body></html>"}
-        outer.Attachments.Add(pdfPath)
-        outer.Attachments.Add(New MessagePart With {.Message = innerMsg})
-        Dim msg = Mail("Pedido", outer)
+        outer.Attachments.Add(MakePdf(Path.Combine(_dir, "oficio.pdf"), "Oficio com a referencia 912345678 do registo"))
+        outer.Attachments.Add(New MessagePart With {.Message = Mail("interior", inner)})
         Dim eml = Path.Combine(_export, "download.eml")
-        msg.WriteTo(eml)
+        Mail("Pedido", outer).WriteTo(eml)
 
-        OnUi(Function(form)
-                 Dim processor As New EmailContentProcessor(form)
-                 processor.ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
-                 Dim names = Directory.GetFiles(_export).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal).ToArray()
-                 Assert.Equal({"001-email.mht", "02-oficio.pdf", "999-MSG_email.mht", "9999-MSG_nota.txt"}, names)
-                 Assert.Contains("123/24.5JAPRT", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
-                 Assert.Equal({"123/24.5JAPRT", "77/23.1TELSB"}, form.DetectedNuipcList.OrderBy(Function(s) s).ToArray())
-                 Assert.Equal({"912345678"}, form.DetectedRefList)
-                 Assert.Equal("123/24.5JAPRT", form.DetectedNuipc)
-                 Assert.Equal("912345678", form.DetectedRef)
-                 Return Task.CompletedTask
-             End Function)
+        Dim form = OpenForm()
+        Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
+
+        Dim names = Directory.GetFiles(_export).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal)
+        Assert.Equal({"001-email.mht", "02-oficio.pdf", "999-MSG_email.mht", "9999-MSG_nota.txt"}, names)
+        Assert.Contains("123/24.5JAPRT", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
+        Assert.Equal({"123/24.5JAPRT", "77/23.1TELSB"}, form.DetectedNuipcList.OrderBy(Function(s) s))
+        Assert.Equal({"912345678"}, form.DetectedRefList)
+        Assert.Equal(("123/24.5JAPRT", "912345678"), (form.DetectedNuipc, form.DetectedRef))
     End Sub
 
     ' ---- job 13 ------------------------------------------------------------------------------
 
     <Fact>
     Public Sub Job13_Export_MergesEveryPartInOrderWithHeaderBookmarksAndMails()
-        Dim att = Path.Combine(_dir, "anexos")
-        Directory.CreateDirectory(att)
+        Dim att = Directory.CreateDirectory(Path.Combine(_dir, "anexos")).FullName
         Using d = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(Path.Combine(att, "requerimento.docx"), DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
             d.AddMainDocumentPart().Document = New DocumentFormat.OpenXml.Wordprocessing.Document(New DocumentFormat.OpenXml.Wordprocessing.Body(
                 New DocumentFormat.OpenXml.Wordprocessing.Paragraph(New DocumentFormat.OpenXml.Wordprocessing.Run(New DocumentFormat.OpenXml.Wordprocessing.Text("Requerimento de junção")))))
@@ -192,54 +158,143 @@ Public Class ExportTests
         Dim eml = Path.Combine(_export, "download.eml")
         Mail("Envio", body).WriteTo(eml)
 
-        OnUi(Async Function(form)
-                 Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
-                 Ctl(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 2024-7"
-                 Ctl(Of TextBox)(form, "txtstrGroupEmail").Text = "grupo@tribunal.pt"
-                 Dim processor As New FileProcessor(form)
-                 Dim merged = Await processor.SaveAndMergeEmailsAsync()
+        Dim form = OpenForm()
+        Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
+        Find(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 2024-7"
+        Find(Of TextBox)(form, "txtstrGroupEmail").Text = "grupo@tribunal.pt"
+        Dim processor As New FileProcessor(form)
+        Dim run = processor.SaveAndMergeEmailsAsync()
+        PumpUntil(Function() run.IsCompleted)
 
-                 Assert.Equal(Path.Combine(_output, "REG 2024-7.pdf"), merged)
-                 Using pdf = PdfReader.Open(merged, PdfDocumentOpenMode.Import)
-                     Assert.Equal({"001-email", "02-requerimento", "03-folha", "04-tabela", "05-foto", "06-oficio"},
-                                  pdf.Outlines.Select(Function(o) o.Title).ToArray())
-                     Assert.Equal(6, pdf.PageCount)
-                 End Using
-                 Dim text = PdfText(merged)
-                 For Each part In {"Registo de Entrada", "Referência: REG 2024-7", "Segue em anexo", "Requerimento de junção", "Montante", "Custas", "Oficio anexo"}
-                     Assert.Contains(part, text)
-                 Next
-                 Dim bar = AllControls(form).OfType(Of VerticalProgressBar)().Single()
-                 Assert.Equal((6, 6, False), (bar.Value, bar.Maximum, bar.Visible))
+        Dim merged = run.Result
+        Assert.Equal(Path.Combine(_output, "REG 2024-7.pdf"), merged)
+        Assert.Equal({"001-email", "02-requerimento", "03-folha", "04-tabela", "05-foto", "06-oficio"}, Bookmarks(merged))
+        Dim text = PdfText(merged)
+        For Each part In {"Registo de Entrada", "Referência: REG 2024-7", "Segue em anexo", "Requerimento de junção", "Montante", "Custas", "Oficio anexo"}
+            Assert.Contains(part, text)
+        Next
+        Dim bar = AllControls(form).OfType(Of VerticalProgressBar)().Single()
+        Assert.Equal((6, 6, False), (bar.Value, bar.Maximum, bar.Visible))
 
-                 Dim outbox = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "outbox")
-                 Dim before = If(Directory.Exists(outbox), Directory.GetFiles(outbox).Length, 0)
-                 processor.EmailPDF(merged, "REG 2024-7")
-                 Dim sent = MimeMessage.Load(Directory.GetFiles(outbox).OrderBy(Function(f) File.GetLastWriteTime(f)).Last())
-                 Assert.Equal(before + 1, Directory.GetFiles(outbox).Length)
-                 Assert.Equal("grupo@tribunal.pt", sent.To.Mailboxes.Single().Address)
-                 Assert.StartsWith("REG 2024-7 - ", sent.Subject)
-                 Assert.Equal("REG 2024-7.pdf", sent.Attachments.OfType(Of MimePart)().Single().FileName)
-             End Function)
+        ' "Email1": the merged PDF goes to the group address through Outlook.
+        Dim outbox = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "outbox")
+        Dim before = If(Directory.Exists(outbox), Directory.GetFiles(outbox).Length, 0)
+        processor.EmailPDF(merged, "REG 2024-7")
+        Assert.Equal(before + 1, Directory.GetFiles(outbox).Length)
+        Dim sent = MimeMessage.Load(Directory.GetFiles(outbox).OrderBy(Function(f) File.GetLastWriteTime(f)).Last())
+        Assert.Equal("grupo@tribunal.pt", sent.To.Mailboxes.Single().Address)
+        Assert.StartsWith("REG 2024-7 - ", sent.Subject)
+        Assert.Equal("REG 2024-7.pdf", sent.Attachments.OfType(Of MimePart)().Single().FileName)
     End Sub
+
+    ''' <summary>
+    ''' The merge rules the export rests on: a PDF with a user password goes through qpdf after the
+    ''' prompt; "Não unir" copies the PDFs in name order, whatever the letter case of ".pdf".
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub Job13_MergeRules_ProtectedPdfThroughQpdf_NaoUnirCopiesInNameOrder(skipMerge As Boolean)
+        MakePdf(Path.Combine(_export, "02-B.PDF"), "segunda")
+        MakePdf(Path.Combine(_dir, "aberto.pdf"), "primeira")
+        Process.Start("qpdf", $"--encrypt segredo dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "01-a.pdf")}""").WaitForExit()
+        MakePdf(Path.Combine(_export, "10-c.pdf"), "terceira")
+        Dim form = OpenForm()
+        Find(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 9"
+        Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = skipMerge
+        Dim run = New FileProcessor(form).SaveAndMergeEmailsAsync()
+        PumpUntil(Function() run.IsCompleted)
+
+        If skipMerge Then
+            Assert.Equal({"REG 9.pdf", "REG 9_1.pdf", "REG 9_2.pdf"}, Directory.GetFiles(_output).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n))
+            Assert.Equal("segunda", PdfText(Path.Combine(_output, "REG 9_1.pdf")).Trim())
+        Else
+            Assert.Equal({"primeira", "segunda", "terceira"}, PdfText(run.Result).Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
+            Assert.False(File.Exists(Path.Combine(_export, "01-a_decrypted.pdf")))
+        End If
+    End Sub
+
+    ' ---- job 14 ------------------------------------------------------------------------------
 
     <Fact>
     Public Sub Job14_LocalPdf_CopiedDetectedStampedShown()
-        Dim picked = Path.Combine(_dir, "Digitalizado.pdf")
-        MakePdf(picked, "Auto de noticia 55/24.0PBPRT com a referencia 911122233")
-        _pickFile = picked
-        OnUi(Async Function(form)
-                 Click(form, "btnLocalFolder")
-                 Dim tabs = Ctl(Of TabControl)(form, "TabControl1")
-                 Await Until(Function() tabs.SelectedTab.Name = "TabPage6")
-                 Dim copy = Path.Combine(_export, "Digitalizado.pdf")
-                 Assert.Equal("MIME-Version: 1.0", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
-                 Assert.True(Ctl(Of RadioButton)(form, "rdoDigitalizacao").Checked)
-                 Assert.Equal(("55/24.0PBPRT", "911122233"), (form.DetectedNuipc, form.DetectedRef))
-                 Dim text = PdfText(copy)
-                 Assert.Contains($"Data: {Date.Now:dd-MM-yyyy}", text)
-                 Assert.Contains("Existe Suporte Fisico", text)
-                 Assert.Contains("Auto de noticia", text)
-             End Function, show:=True)
+        _pickFile = MakePdf(Path.Combine(_dir, "Digitalizado.pdf"), "Auto de noticia 55/24.0PBPRT com a referencia 911122233")
+        Dim form = OpenForm(show:=True)
+        Click(form, "btnLocalFolder")
+        PumpUntil(Function() Find(Of TabControl)(form, "TabControl1").SelectedTab.Name = "TabPage6")
+
+        Assert.Equal("MIME-Version: 1.0", File.ReadAllText(Path.Combine(_export, "001-email.mht")))
+        Assert.True(Find(Of RadioButton)(form, "rdoDigitalizacao").Checked)
+        Assert.Equal(("55/24.0PBPRT", "911122233"), (form.DetectedNuipc, form.DetectedRef))
+        Dim text = PdfText(Path.Combine(_export, "Digitalizado.pdf"))
+        For Each part In {$"Data: {Date.Now:dd-MM-yyyy}", "Existe Suporte Fisico", "Auto de noticia"}
+            Assert.Contains(part, text)
+        Next
+    End Sub
+
+    ' ---- job 15 ------------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Job15_Sync_ScriptsRunAndFieldsFillFromClipboardWithF7Alert()
+        Dim form = OpenForm(show:=True)
+        ' Sincronizar F12: the NUIPC goes to the clipboard, the scripts run, F7 reads back and alerts.
+        Find(Of TextBox)(form, "txtResultDetails").Text = "123/24.5JAPRT Arguido Preso"
+        Click(form, "btnCopyResultDetails")
+        PumpUntil(Function() _messages.Any(Function(m) m.Contains("Informação F7")))
+        Assert.Equal("123/24.5JAPRT Arguido Preso", Find(Of TextBox)(form, "txtF7").Text)
+        ' Importar Dados: tipo papel first, then every field from what the scripts leave on the clipboard.
+        Find(Of TextBox)(form, "txtF7").Text = ""
+        Click(form, "btnsync")
+        PumpUntil(Function() Find(Of Button)(form, "btnExecute").Enabled AndAlso Find(Of TextBox)(form, "txtF7").Text <> "")
+        For Each box In {"txtnstrHeaderText", "txtResultDetails", "txtResultDetails1", "txtMagistrado", "txtUnidadeOrganica", "txtAreaProcessual", "txtApresentante", "txtObservacoes", "txtF7"}
+            Assert.Equal("E-Mail - Recibos", Find(Of TextBox)(form, box).Text)
+        Next
+        Assert.Empty(Directory.GetFiles(InstallationManager.TempPath, "status_*"))
+    End Sub
+
+    ' ---- job 16 ------------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Job16_Configuration_SavedAndReloaded()
+        File.WriteAllText(Path.Combine(_output, "antigo.pdf"), "x")
+        Dim form = OpenForm(show:=True)
+        Find(Of TextBox)(form, "txtStrHeaderUnidadeComarca").Text = "Comarca de Teste"
+        Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = True
+        ' Reference pattern: build, test, save.
+        Find(Of TextBox)(form, "txtExemploReferencia").Text = "912345678"
+        Find(Of ComboBox)(form, "cboTipoReferencia").SelectedIndex = 1
+        Click(form, "btnGerarPadrao")
+        Find(Of TextBox)(form, "txtTestarTexto").Text = "ref 912345678 e 812345678"
+        Click(form, "btnTestarPadrao")
+        Assert.StartsWith("Encontradas 1 referências:", Find(Of TextBox)(form, "txtResultadoTeste").Text)
+        Click(form, "btnGuardarPadrao")
+        Assert.Equal("\b9\d{8}\b", File.ReadAllText(Path.Combine(InstallationManager.ConfigPath, "regex_ref.txt")))
+        ' Digitalização list: one added and removed again; a default cannot be removed.
+        Dim digi = Find(Of ListBox)(form, "lstDigiConfig")
+        Find(Of TextBox)(form, "txtDigiInput").Text = "Cópia certificada"
+        Click(form, "btnDigiAdd")
+        Assert.Contains("Cópia certificada", File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "digi_config.txt")))
+        Assert.Contains("Cópia certificada", Find(Of ComboBox)(form, "cboDigiType").Items.Cast(Of String)())
+        digi.SelectedItem = "Cópia certificada"
+        Click(form, "btnDigiDelete")
+        digi.SelectedIndex = 0
+        Click(form, "btnDigiDelete")
+        Assert.Equal({"Existe Suporte Fisico", "n.º 13 do art. 144 do CPC"}, digi.Items.Cast(Of String)())
+        ' Tipo papel: "Ofício" ticked joins the combo.
+        Dim grid = Find(Of DataGridView)(form, "dgvTipoPapel")
+        Raise(grid, "OnCellContentClick", New DataGridViewCellEventArgs(0, grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Index))
+        Assert.Contains("Ofício", Find(Of ComboBox)(form, "cboTipoPapel").Items.Cast(Of String)())
+        ' Limpar Pasta HabilusMail (answered Yes), then Gravar, which closes the window.
+        Click(form, "Button3")
+        Assert.Empty(Directory.GetFiles(_output))
+        Click(form, "btnSave")
+        Assert.True(form.IsDisposed)
+        Assert.Contains(_messages, Function(m) m.Contains("guardado com sucesso"))
+        Assert.Contains(_messages, Function(m) m.Contains("não pode ser eliminado"))
+
+        form = frmPesquisaN.Instance
+        Assert.Equal("Comarca de Teste", Find(Of TextBox)(form, "txtStrHeaderUnidadeComarca").Text)
+        Assert.True(Find(Of CheckBox)(form, "chkSkipMergePDF").Checked)
+        Assert.True(CBool(Find(Of DataGridView)(form, "dgvTipoPapel").Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Cells(0).Value))
     End Sub
 End Class

@@ -4,19 +4,20 @@ Imports PdfSharp.Pdf.IO
 
 ''' <summary>
 ''' Jobs 12-16: the export window (frmPesquisaN) and the pipeline behind it, driven through the
-''' program's own handlers. A timer answers the dialogs the handlers open (message boxes Yes/OK, the
-''' file dialog with the chosen file, the PDF password prompt).
+''' program's own handlers. A message filter answers the dialogs the handlers open (message boxes
+''' Yes/OK, the file dialog with the chosen file, the PDF password prompt) on their first message.
 ''' </summary>
 <Collection("Forms")>
 Public Class ExportTests
-    Implements IDisposable
+    Implements IDisposable, IMessageFilter
 
     Private ReadOnly _dir As String = NewFolder("export_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _export As String = Path.Combine(_dir, "export")
     Private ReadOnly _output As String = Path.Combine(_dir, "output")
     Private ReadOnly _messages As New List(Of String)
-    Private ReadOnly _answerer As New Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly _answered As New HashSet(Of Form)
     Private _pickFile As String
+    Private _form As frmPesquisaN
 
     Public Sub New()
         Directory.CreateDirectory(_export)
@@ -34,13 +35,12 @@ Public Class ExportTests
         For Each name In {"regex_nuipc.txt", "regex_ref.txt", "f7alertas.txt"}
             File.Copy(Path.Combine(InstallationManager.ResourcesPath, name), Path.Combine(InstallationManager.ConfigPath, name), True)
         Next
-        AddHandler _answerer.Tick, AddressOf AnswerDialogs
-        _answerer.Start()
+        Application.AddMessageFilter(Me)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _answerer.Stop()
-        If Not frmPesquisaN.Instance.IsDisposed Then frmPesquisaN.Instance.Dispose()
+        Application.RemoveMessageFilter(Me)
+        _form?.Dispose()
     End Sub
 
     ' ---- helpers ------------------------------------------------------------------------------
@@ -49,29 +49,33 @@ Public Class ExportTests
     Private Function OpenForm(Optional show As Boolean = False) As frmPesquisaN
         If show Then frmPesquisaN.ShowForm()
         Dim form = frmPesquisaN.Instance
+        _form = form
         Find(Of TextBox)(form, "txtStrHeaderExport").Text = _export
         Find(Of TextBox)(form, "txtStrHeaderOutput").Text = _output
         Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = False
         Return form
     End Function
 
-    Private Sub AnswerDialogs(sender As Object, e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso TypeOf x IsNot frmPesquisaN).ToList()
-            If TypeOf f Is PasswordPromptForm Then
-                CType(f, PasswordPromptForm).Password = "segredo"
-                f.DialogResult = DialogResult.OK
-            ElseIf _pickFile IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
-                ' Mono's file dialog: the editable combo takes the file name, then Open.
-                AllControls(f).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = _pickFile
-                _pickFile = Nothing
-                AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-            ElseIf f.GetType().Name = "MessageBoxForm" Then
-                ' Mono draws the message itself, so its text is read from the form's string fields.
-                _messages.Add(f.Text & ": " & String.Join(" | ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
-                f.DialogResult = If(AllControls(f).Any(Function(b) b.Text = "Yes"), DialogResult.Yes, DialogResult.OK)
-            End If
-        Next
-    End Sub
+    Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        Dim f = Control.FromHandle(m.HWnd)?.FindForm()
+        If f Is Nothing OrElse Not f.Visible OrElse TypeOf f Is frmPesquisaN OrElse Not _answered.Add(f) Then Return False
+        If TypeOf f Is PasswordPromptForm Then
+            CType(f, PasswordPromptForm).Password = "segredo"
+            f.DialogResult = DialogResult.OK
+        ElseIf _pickFile IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
+            ' Mono's file dialog: the editable combo takes the file name, then Open.
+            AllControls(f).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = _pickFile
+            _pickFile = Nothing
+            AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+        ElseIf f.GetType().Name = "MessageBoxForm" Then
+            ' Mono draws the message itself, so its text is read from the form's string fields.
+            _messages.Add(f.Text & ": " & String.Join(" | ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
+            f.DialogResult = If(AllControls(f).Any(Function(b) b.Text = "Yes"), DialogResult.Yes, DialogResult.OK)
+        Else
+            _answered.Remove(f)
+        End If
+        Return False
+    End Function
 
     Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
@@ -243,11 +247,12 @@ Public Class ExportTests
         PumpUntil(Function() _messages.Any(Function(m) m.Contains("Informação F7")))
         Assert.Equal("123/24.5JAPRT Arguido Preso", Find(Of TextBox)(form, "txtF7").Text)
         ' Importar Dados: tipo papel first, then every field from what the scripts leave on the clipboard.
+        Dim tipo = CStr(Find(Of ComboBox)(form, "cboTipoPapel").SelectedItem)
         Find(Of TextBox)(form, "txtF7").Text = ""
         Click(form, "btnsync")
         PumpUntil(Function() Find(Of Button)(form, "btnExecute").Enabled AndAlso Find(Of TextBox)(form, "txtF7").Text <> "")
         For Each box In {"txtnstrHeaderText", "txtResultDetails", "txtResultDetails1", "txtMagistrado", "txtUnidadeOrganica", "txtAreaProcessual", "txtApresentante", "txtObservacoes", "txtF7"}
-            Assert.Equal("E-Mail - Recibos", Find(Of TextBox)(form, box).Text)
+            Assert.Equal(tipo, Find(Of TextBox)(form, box).Text)
         Next
         Assert.Empty(Directory.GetFiles(InstallationManager.TempPath, "status_*"))
     End Sub
@@ -280,10 +285,12 @@ Public Class ExportTests
         digi.SelectedIndex = 0
         Click(form, "btnDigiDelete")
         Assert.Equal({"Existe Suporte Fisico", "n.º 13 do art. 144 do CPC"}, digi.Items.Cast(Of String)())
-        ' Tipo papel: "Ofício" ticked joins the combo.
+        ' Tipo papel: a click on "Ofício" ticks or unticks it, and the combo follows.
         Dim grid = Find(Of DataGridView)(form, "dgvTipoPapel")
-        Raise(grid, "OnCellContentClick", New DataGridViewCellEventArgs(0, grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Index))
-        Assert.Contains("Ofício", Find(Of ComboBox)(form, "cboTipoPapel").Items.Cast(Of String)())
+        Dim row = grid.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício")
+        Dim ticked = Not CBool(row.Cells(0).Value)
+        Raise(grid, "OnCellContentClick", New DataGridViewCellEventArgs(0, row.Index))
+        Assert.Equal(ticked, Find(Of ComboBox)(form, "cboTipoPapel").Items.Contains("Ofício"))
         ' Limpar Pasta HabilusMail (answered Yes), then Gravar, which closes the window.
         Click(form, "Button3")
         Assert.Empty(Directory.GetFiles(_output))
@@ -293,8 +300,9 @@ Public Class ExportTests
         Assert.Contains(_messages, Function(m) m.Contains("não pode ser eliminado"))
 
         form = frmPesquisaN.Instance
+        _form = form
         Assert.Equal("Comarca de Teste", Find(Of TextBox)(form, "txtStrHeaderUnidadeComarca").Text)
-        Assert.True(Find(Of CheckBox)(form, "chkSkipMergePDF").Checked)
-        Assert.True(CBool(Find(Of DataGridView)(form, "dgvTipoPapel").Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Cells(0).Value))
+        Assert.True(Find(Of CheckBox)(form, "chkSkipMergePDF").Checked, "Não unir reloaded")
+        Assert.Equal(ticked, CBool(Find(Of DataGridView)(form, "dgvTipoPapel").Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Cells(0).Value))
     End Sub
 End Class

@@ -90,6 +90,8 @@ Partial Public Class frmPesquisaN
         End If
         If Not _instance.Visible Then
             _instance.Show()
+            ' Load closes the window when the AutoHotkey files are missing; nothing is left to bring forward.
+            If _instance.IsDisposed Then Return
         End If
         ' A minimized window is restored before activation so that it actually comes into view.
         If _instance.WindowState = FormWindowState.Minimized Then

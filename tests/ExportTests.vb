@@ -218,6 +218,19 @@ Public Class ExportTests
         End If
     End Sub
 
+    <Fact>
+    Public Sub ExportWindow_ClosesAtLoadWithoutAutoHotkeyFiles()
+        Dim uia = Path.Combine(InstallationManager.ResourcesPath, "UIA.ahk")
+        File.Move(uia, uia & ".off")
+        Try
+            frmPesquisaN.ShowForm()
+        Finally
+            File.Move(uia & ".off", uia)
+        End Try
+        Assert.Contains(_messages, Function(m) m.StartsWith("Missing Required Files"))
+        Assert.False(frmPesquisaN.IsActive)
+    End Sub
+
     ' ---- job 14 ------------------------------------------------------------------------------
 
     <Fact>

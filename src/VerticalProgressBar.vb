@@ -38,7 +38,7 @@ Public Class VerticalProgressBar
 
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         MyBase.OnPaint(e)
-        Dim fraction As Double = If(_maximum > 0, Math.Min(1.0, Math.Max(0.0, _value / _maximum)), 0.0)
+        Dim fraction As Double = If(_maximum > 0, Math.Min(1.0, _value / _maximum), 0.0)
         Dim barHeight As Integer = CInt(Height * fraction)
         Using brush As New SolidBrush(BarColor)
             e.Graphics.FillRectangle(brush, 0, Height - barHeight, Width, barHeight)

@@ -1,7 +1,6 @@
 Imports System.Text
 
 ''' <summary>Processar Papeis Avulsos (issue 11, jobs 18a-18c) through ProcessingForm's own code.</summary>
-<Collection("Forms")>
 Public Class ProcessingFormTests
     Implements IDisposable
 
@@ -43,6 +42,36 @@ Public Class ProcessingFormTests
         Assert.Same(Table("dtInput"), Find(Of DataGridView)(form, "DataGridView1").DataSource)
     End Sub
 
+    <Fact> Sub J18b_EachNuipcLandsByWhatAhkResultHolds()
+        For Each nuipc In {"123/24.5PBLSB", "45/23.0T9LSB"}
+            Table("dtInput").Rows.Add(nuipc)
+        Next
+        ' The court's window answers only for 123/24.5PBLSB; for the other the stand-in's "||" stays.
+        Dim resultFile = Path.Combine(avulsos, "ahk_result.txt")
+        Dim court As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler court.Tick, Sub()
+                                   If Clipboard.GetText() = "123/24.5PBLSB" AndAlso Not File.Exists(resultFile) Then
+                                       File.WriteAllText(resultFile, "02/01/2024|Dra. Ana Sousa|1.ª Secção", Encoding.GetEncoding(1252))
+                                   End If
+                               End Sub
+        court.Start()
+        Find(Of Button)(form, "btnProcess").PerformClick()
+        Pump(Function() Find(Of Button)(form, "btnProcess").Enabled)
+        court.Dispose()
+
+        Assert.Equal({"123/24.5PBLSB|02/01/2024|Dra. Ana Sousa|1.ª Secção"}, Table("dtFound").Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)))
+        Assert.Equal({"45/23.0T9LSB"}, Column("dtNotFound"))
+    End Sub
+
+    ''' <summary>ProcessarLinha's FileAppend names the file the form polls (it once named the program's temp folder).</summary>
+    <Fact> Sub ProcessarLinhaWritesWhereTheFormReads()
+        Dim resultPath = CStr(Priv(form, "GetAhkResultPath"))
+        File.Delete(resultPath)
+        Dim run = AhkScripts.ExecuteScriptAsync(AhkScripts.ProcessarLinha, 15000)
+        Pump(Function() run.IsCompleted)
+        Assert.Equal("||", File.ReadAllText(resultPath))
+    End Sub
+
     <Fact> Sub J18c_ExportsNotFoundTxtAndFoundXlsx()
         Table("dtNotFound").Rows.Add("45/23.0T9LSB")
         Table("dtFound").Rows.Add("123/24.5PBLSB", "02/01/2024", "Dra. Ana Sousa", "1.ª Secção")
@@ -50,7 +79,7 @@ Public Class ProcessingFormTests
         Find(Of Button)(form, "btnExportFound").PerformClick()
 
         Dim txt = Directory.GetFiles(avulsos, "Lista001_naoDistribuidos_*.txt").Single()
-        Assert.Equal("45/23.0T9LSB" & vbTab & vbCrLf, File.ReadAllText(txt, Encoding.GetEncoding(1252)))
+        Assert.Equal("45/23.0T9LSB" & vbTab & Environment.NewLine, File.ReadAllText(txt, Encoding.GetEncoding(1252)))
         Dim xlsx = Directory.GetFiles(avulsos, "Lista001_Distribuidos_*.xlsx").Single()
         Using book As New ClosedXML.Excel.XLWorkbook(xlsx)
             Dim sheet = book.Worksheet(1)

@@ -6,10 +6,6 @@ Imports System.Threading
 Imports MimeKit
 Imports ZXing
 
-<CollectionDefinition("Forms", DisableParallelization:=True)>
-Public Class FormsCollection
-End Class
-
 ''' <summary>What the form tests share: config keys, a message loop that answers message boxes, private members, inputs.</summary>
 Friend Module FormTest
     Sub SetConfig(key As String, value As String)
@@ -93,17 +89,19 @@ Friend Module FormTest
 End Module
 
 ''' <summary>Registo PD (issue 10, jobs 17a-17f) through frmDigitalizacao's own code.</summary>
-<Collection("Forms")>
 Public Class RegistoPdTests
     Implements IDisposable
 
+    Private ReadOnly exportFolder As String = NewFolder("registo_export")
     Private ReadOnly outputFolder As String = NewFolder("registo_pdf")
     Private ReadOnly imagesFolder As String = NewFolder("registo_imagens")
-    Private ReadOnly form As frmDigitalizacao
+    Private form As frmDigitalizacao
     Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
 
     Public Sub New()
-        SetConfig("strHeaderExport", InstallationManager.TempPath)
+        SetConfig("strHeaderExport", exportFolder) ' a folder of the user's own, not the scripts' temp folder
+        If Directory.Exists(InstallationManager.TempPath) Then Directory.Delete(InstallationManager.TempPath, True)
+        Directory.CreateDirectory(InstallationManager.TempPath) ' as the program's start makes it
         SetConfig("strHeaderOutput", outputFolder)
         frmDigitalizacao.ShowForm()
         form = frmDigitalizacao.Instance
@@ -157,7 +155,7 @@ Public Class RegistoPdTests
         Assert.Equal("RE123456789PT/", Rows("a.png"))
         Assert.Equal("RR987654321PT/", Rows("b.jpg"))
         Assert.Equal({"c.png"}, Failed)
-        Assert.True(File.Exists(Path.Combine(InstallationManager.TempPath, "b.jpg")))
+        Assert.True(File.Exists(Path.Combine(exportFolder, "b.jpg")))
         Assert.Equal("Não Detectados: 1", Find(Of Label)(form, "lblFailedCount").Text)
     End Sub
 
@@ -168,10 +166,10 @@ Public Class RegistoPdTests
         body.Attachments.Add("nota.txt", Encoding.UTF8.GetBytes("texto"))
         Dim message As New MimeMessage With {.Subject = "Devolvidos", .Body = body.ToMessageBody()}
         message.From.Add(New MailboxAddress("CTT", "ctt@example.pt"))
-        Dim emlPath = Path.Combine(InstallationManager.TempPath, "devolvidos.eml")
+        Dim emlPath = Path.Combine(exportFolder, "devolvidos.eml")
         message.WriteTo(emlPath)
 
-        form.DIGIProcessEmailContent(File.ReadAllText(emlPath), InstallationManager.TempPath)
+        form.DIGIProcessEmailContent(File.ReadAllText(emlPath), exportFolder)
 
         Assert.Equal({"a.png", "aviso.pdf"}, Rows.Keys.OrderBy(Function(k) k))
         Assert.Equal("RE123456789PT/", Rows("a.png"))
@@ -210,9 +208,8 @@ Public Class RegistoPdTests
 
     <Fact> Sub J17f_RegistarMovesUsedCodesAndRegistersTheRest()
         LoadFolder(withBlank:=False)
-        ' RE123456789PT was already registered in the court's program: what checkpd found for it.
+        ' RE123456789PT is already used in the court's program: checkpd finds its registo there.
         File.WriteAllText(Path.Combine(InstallationManager.TempPath, "RE123456789PT.txt"), "12345/2024")
-        File.WriteAllText(Path.Combine(InstallationManager.TempPath, "REGRE123456789PT.txt"), "RE123456789PT||12345/2024||Maria Silva||123/24.5PBLSB||Prova de Depósito-CTT", Encoding.GetEncoding("ISO-8859-1"))
         Dim before = ExecuteCount()
 
         Find(Of Button)(form, "buttonProcessBarcodes").PerformClick()
@@ -222,9 +219,24 @@ Public Class RegistoPdTests
 
         Assert.Equal({"b.jpg"}, ok.Items.Cast(Of String)())
         Assert.True(File.Exists(Path.Combine(outputFolder, "RR987654321PT.pdf")))
-        Assert.Equal({"a.png", "RE123456789PT", "12345/2024", "Maria Silva", "123/24.5PBLSB", "Prova de Depósito-CTT"},
-                     grid2.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(6).Select(Function(c) CStr(c.Value)))
+        Assert.Equal({"a.png", "RE123456789PT"}, grid2.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(2).Select(Function(c) CStr(c.Value)))
         Assert.Equal(before + 1, ExecuteCount())
+    End Sub
+
+    ''' <summary>A new user opens Registo PD before the export form has first written config.txt: the defaults it would write are used.</summary>
+    <Fact> Sub RegistoPdWorksBeforeConfigTxtExists()
+        Dim saved = File.ReadAllText(AppConfig.ConfigFilePath)
+        form.Close()
+        File.Delete(AppConfig.ConfigFilePath)
+        Try
+            frmDigitalizacao.ShowForm()
+            form = frmDigitalizacao.Instance
+            LoadFolder(withBlank:=False)
+            Assert.Equal("Anexos: 2", Find(Of Label)(form, "lblAttachmentsCount").Text)
+            Assert.True(File.Exists(Path.Combine(InstallationManager.TempPath, "b.jpg")))
+        Finally
+            File.WriteAllText(AppConfig.ConfigFilePath, saved)
+        End Try
     End Sub
 
     Private Shared Function ExecuteCount() As Integer

@@ -121,17 +121,6 @@ Public Class MainWindowTests
         CType(f.Controls("MenuStrip"), MenuStrip).Items.Cast(Of ToolStripMenuItem).First().DropDownItems(name)?.PerformClick()
     End Sub
 
-    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
-        Return CType(f.Controls.Find(name, True).Single(), T)
-    End Function
-
-    Private Shared Function Member(o As Object, name As String, ParamArray args As Object()) As Object
-        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
-        Dim field = o.GetType().GetField(name, flags)
-        If field IsNot Nothing Then Return field.GetValue(o)
-        Return o.GetType().GetMethod(name, flags).Invoke(o, args)
-    End Function
-
     Private Shared Function Fixture(name As String, content As String) As String
         Directory.CreateDirectory(Work)
         Dim file = Path.Combine(Work, name)
@@ -146,11 +135,11 @@ Public Class MainWindowTests
         Setup(Nothing, Nothing)
         dialogs(GetType(SettingsForm)) =
             Sub(s)
-                Ctl(Of TextBox)(s, "txtMainEmail").Text = "joao.silva@tribunais.org.pt"
-                Ctl(Of TextBox)(s, "txtMainPassword").Text = "segredo"
-                Ctl(Of TextBox)(s, "txtAdditionalEmail").Text = "seccao@tribunais.org.pt"
-                Ctl(Of Button)(s, "btnAddAccount").PerformClick()
-                Ctl(Of Button)(s, "btnSave").PerformClick()
+                Find(Of TextBox)(s, "txtMainEmail").Text = "joao.silva@tribunais.org.pt"
+                Find(Of TextBox)(s, "txtMainPassword").Text = "segredo"
+                Find(Of TextBox)(s, "txtAdditionalEmail").Text = "seccao@tribunais.org.pt"
+                Find(Of Button)(s, "btnAddAccount").PerformClick()
+                Find(Of Button)(s, "btnSave").PerformClick()
             End Sub
         OnUi(Async Function()
                  Dim f = Await StartMain(2)
@@ -158,7 +147,7 @@ Public Class MainWindowTests
                  Assert.Equal("https://outlook.office.com/mail/seccao@tribunais.org.pt/", View(f, 1).CoreWebView2.Source)
                  Assert.Same(f, MainForm.Instance)
                  ' Start-up does not wait forever for the main tab: the unread timer starts after it.
-                 Assert.True(Await Until(Function() CType(Member(f, "unreadCountTimer"), Windows.Forms.Timer).Enabled))
+                 Assert.True(Await Until(Function() CType(Priv(f, "unreadCountTimer"), Windows.Forms.Timer).Enabled))
                  f.Dispose()
              End Function)
     End Sub
@@ -169,10 +158,10 @@ Public Class MainWindowTests
         Dim rows As New List(Of String)
         dialogs(GetType(SettingsForm)) =
             Sub(s)
-                Ctl(Of TextBox)(s, "txtMainPassword").Text = "nova"
-                Ctl(Of TextBox)(s, "txtAdditionalEmail").Text = "dois@tribunais.org.pt"
-                Ctl(Of Button)(s, "btnAddAccount").PerformClick()
-                Ctl(Of Button)(s, "btnSave").PerformClick()
+                Find(Of TextBox)(s, "txtMainPassword").Text = "nova"
+                Find(Of TextBox)(s, "txtAdditionalEmail").Text = "dois@tribunais.org.pt"
+                Find(Of Button)(s, "btnAddAccount").PerformClick()
+                Find(Of Button)(s, "btnSave").PerformClick()
             End Sub
         OnUi(Async Function()
                  Dim f = Await StartMain(2)
@@ -180,7 +169,7 @@ Public Class MainWindowTests
                  ' Opened again, the form shows what was stored.
                  dialogs(GetType(SettingsForm)) =
                      Sub(s)
-                         rows.AddRange(Ctl(Of DataGridView)(s, "dgvAccounts").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
+                         rows.AddRange(Find(Of DataGridView)(s, "dgvAccounts").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
                          s.Close()
                      End Sub
                  ClickItem(f, "mnuSettings")
@@ -212,9 +201,9 @@ Public Class MainWindowTests
                  ClickItem(f, "CloseTabButton")
                  Assert.Equal({"joao.silva", "dois"}, Titles(f))
                  ' The unread update names each tab from settingsAccountTabs, which moved along.
-                 Member(f, "UpdateAllTabsUnreadCount", Nothing, EventArgs.Empty)
+                 Priv(f, "UpdateAllTabsUnreadCount", Nothing, EventArgs.Empty)
                  Assert.True(Await Until(Function() Titles(f)(1) = "dois"))
-                 Assert.Equal("dois@tribunais.org.pt", CType(Member(f, "settingsAccountTabs"), Dictionary(Of Integer, String))(1))
+                 Assert.Equal("dois@tribunais.org.pt", CType(Priv(f, "settingsAccountTabs"), Dictionary(Of Integer, String))(1))
                  ' The main account's tab stays.
                  Tabs(f).SelectedIndex = 0
                  ClickItem(f, "CloseTabButton")
@@ -237,7 +226,7 @@ Public Class MainWindowTests
                  Dim f = Await StartMain(2)
                  ' A page that shows no unread count leaves the bare account name.
                  Tabs(f).TabPages(1).Text = "seccao (3)"
-                 Member(f, "UpdateAllTabsUnreadCount", Nothing, EventArgs.Empty)
+                 Priv(f, "UpdateAllTabsUnreadCount", Nothing, EventArgs.Empty)
                  Assert.True(Await Until(Function() Titles(f)(1) = "seccao"))
                  ' The export form names the tab as it was; the count may have changed since.
                  Tabs(f).TabPages(1).Text = "seccao (2)"
@@ -258,7 +247,7 @@ Public Class MainWindowTests
                  ClickItem(f, "BetaExportButton")
                  Assert.True(Await Until(Function() captions.Count = 2))
                  Assert.Equal({"Erro", "Erro"}, captions)
-                 Assert.False(CBool(Member(f, "_isDownloadInProgress")) OrElse CBool(Member(f, "_betaMode")))
+                 Assert.False(CBool(Priv(f, "_isDownloadInProgress")) OrElse CBool(Priv(f, "_betaMode")))
                  f.Dispose()
              End Function)
     End Sub
@@ -294,7 +283,7 @@ Public Class MainWindowTests
                  Assert.True(Await Until(Function() frmPesquisaN.IsActive AndAlso frmPesquisaN.Instance.DetectedNuipc <> ""), "export form with NUIPC")
                  Assert.Equal("1234/24.5PBLSB", frmPesquisaN.Instance.DetectedNuipc)
                  Assert.True(File.Exists(Path.Combine(Work, "export", "001-email.mht")))
-                 Assert.False(CBool(Member(f, "_isDownloadInProgress")))
+                 Assert.False(CBool(Priv(f, "_isDownloadInProgress")))
                  frmPesquisaN.Instance.Close()
                  f.Dispose()
              End Function)
@@ -311,8 +300,8 @@ Public Class MainWindowTests
                  Await f.AddNewTab(New Uri(eml).AbsoluteUri, "beta", False)
                  Assert.True(Await Until(Function() Application.OpenForms.OfType(Of ExportEmailBetaForm).Any()), "beta form")
                  Dim beta = Application.OpenForms.OfType(Of ExportEmailBetaForm).First()
-                 Assert.Equal("1234/24.5PBLSB", Member(beta, "_prefillNuipc"))
-                 Assert.False(CBool(Member(f, "_betaMode")))
+                 Assert.Equal("1234/24.5PBLSB", Priv(beta, "_prefillNuipc"))
+                 Assert.False(CBool(Priv(f, "_betaMode")))
                  beta.Close()
                  f.Dispose()
              End Function)

@@ -286,7 +286,7 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' The name match ignores case, and only the first matching tab is used.
+    ''' The name match ignores case and the unread count in the title, and only the first matching tab is used.
     ''' </summary>
     Private Sub TabButton_CLick(name As String)
         ' Loop through the TabPages in the DocumentsTabControl

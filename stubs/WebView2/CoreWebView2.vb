@@ -58,13 +58,11 @@ Namespace Microsoft.Web.WebView2.Core
 
         Private Sub Go(uri As String)
             Dim file = LocalFile(uri)
-            If file IsNot Nothing AndAlso IO.File.Exists(file) AndAlso
-               Not {".htm", ".html"}.Contains(Path.GetExtension(file).ToLowerInvariant()) Then
-                Download(file)
-                Return
-            End If
-            _Source = uri
-            Dim e As New CoreWebView2NavigationCompletedEventArgs With {.IsSuccess = True}
+            ' A navigation that turns into a download keeps the address and completes unsuccessfully.
+            Dim isDownload = file IsNot Nothing AndAlso IO.File.Exists(file) AndAlso
+               Not {".htm", ".html"}.Contains(Path.GetExtension(file).ToLowerInvariant())
+            If isDownload Then Download(file) Else _Source = uri
+            Dim e As New CoreWebView2NavigationCompletedEventArgs With {.IsSuccess = Not isDownload}
             RaiseEvent NavigationCompleted(Me, e)
             _owner.OnNavigationCompleted(e)
         End Sub

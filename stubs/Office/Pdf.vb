@@ -1,36 +1,9 @@
-' Part of the Office stand-ins: the PDFsharp page writer that Word, Excel and PowerPoint share, and
-' a font resolver that hands PDFsharp the DejaVu fonts (there are no platform fonts on Linux).
+' Part of the Office stand-ins: the PDFsharp page writer that Word, Excel and PowerPoint share; fonts
+' come from the iText stand-in's resolver (PDFsharp takes one resolver for the whole program).
 Imports PdfSharp.Drawing
-Imports PdfSharp.Fonts
 Imports PdfSharp.Pdf
 
 Namespace Microsoft.Office.Interop
-
-    Friend Class DejaVuFonts
-        Implements IFontResolver
-        Private Shared ReadOnly Lock As New Object()
-
-        ''' <summary>Every family is drawn as DejaVu Sans, in the bold and italic asked for.</summary>
-        Public Function ResolveTypeface(familyName As String, bold As Boolean, italic As Boolean) As FontResolverInfo Implements IFontResolver.ResolveTypeface
-            Return New FontResolverInfo("DejaVuSans" & If(bold OrElse italic, "-", "") & If(bold, "Bold", "") & If(italic, "Oblique", ""))
-        End Function
-
-        Public Function GetFont(faceName As String) As Byte() Implements IFontResolver.GetFont
-            Return File.ReadAllBytes("/usr/share/fonts/truetype/dejavu/" & faceName & ".ttf")
-        End Function
-
-        ''' <summary>Set as the resolver, or as the fallback when another one is already set.</summary>
-        Shared Sub Install()
-            SyncLock Lock
-                If TypeOf GlobalFontSettings.FontResolver Is DejaVuFonts OrElse TypeOf GlobalFontSettings.FallbackFontResolver Is DejaVuFonts Then Return
-                If GlobalFontSettings.FontResolver Is Nothing Then
-                    GlobalFontSettings.FontResolver = New DejaVuFonts()
-                ElseIf GlobalFontSettings.FallbackFontResolver Is Nothing Then
-                    GlobalFontSettings.FallbackFontResolver = New DejaVuFonts()
-                End If
-            End SyncLock
-        End Sub
-    End Class
 
     ''' <summary>A PDF being written page by page; Y is the current line's top on the current page.</summary>
     Friend Class PdfOut
@@ -40,7 +13,7 @@ Namespace Microsoft.Office.Interop
         Friend Y As Double
 
         Sub New()
-            DejaVuFonts.Install()
+            Global.iText.IO.Font.MachineFontResolver.Install()
         End Sub
 
         Sub NewPage(width As Double, height As Double)

@@ -13,7 +13,7 @@ Namespace iText.IO.Font
             {"serif", {"DejaVuSerif.ttf", "times.ttf"}}, {"serif-bold", {"DejaVuSerif-Bold.ttf", "timesbd.ttf"}},
             {"mono", {"DejaVuSansMono.ttf", "cour.ttf"}}, {"mono-bold", {"DejaVuSansMono-Bold.ttf", "courbd.ttf"}}}
 
-        Friend Shared Sub Install()
+        Public Shared Sub Install()
             SyncLock Files
                 If GlobalFontSettings.FontResolver Is Nothing Then GlobalFontSettings.FontResolver = New MachineFontResolver()
             End SyncLock

@@ -22,13 +22,6 @@ Public Class ExportTests
     Public Sub New()
         Directory.CreateDirectory(_export)
         Directory.CreateDirectory(_output)
-        ' The runner shadow-copies the program, so its bin\Resources comes from the test output folder.
-        Dim resources = Path.Combine(Path.GetDirectoryName(New Uri(GetType(ExportTests).Assembly.CodeBase).LocalPath), "bin", "Resources")
-        Directory.CreateDirectory(InstallationManager.ResourcesPath)
-        Directory.CreateDirectory(InstallationManager.ConfigPath)
-        For Each f In Directory.GetFiles(resources).Where(Function(x) resources <> InstallationManager.ResourcesPath)
-            File.Copy(f, Path.Combine(InstallationManager.ResourcesPath, Path.GetFileName(f)), True)
-        Next
         ' As the program's start does (qpdf into its folder); the pattern files fresh for each test.
         InstallationManager.CreateDirectories()
         InstallationManager.CopyResourceFiles()
@@ -52,6 +45,7 @@ Public Class ExportTests
         _form = form
         Find(Of TextBox)(form, "txtStrHeaderExport").Text = _export
         Find(Of TextBox)(form, "txtStrHeaderOutput").Text = _output
+        Find(Of TextBox)(form, "txtStrHeaderQpdf").Text = InstallationManager.QpdfPath
         Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = False
         Return form
     End Function

@@ -29,6 +29,48 @@ Friend Module FormTest
     End Function
 
     ''' <summary>Runs the message loop until done() or the time is up.</summary>
+    ''' <summary>
+    ''' Runs body on a new STA thread whose Await continuations come back to it: Mono's
+    ''' WindowsFormsSynchronizationContext posts to the first thread that made one.
+    ''' </summary>
+    Sub OnOwnUiThread(body As Action)
+        Dim failure As Exception = Nothing
+        Dim thread As New Threading.Thread(
+            Sub()
+                Try
+                    WindowsFormsSynchronizationContext.AutoInstall = False
+                    Dim parking As New Control()
+                    parking.CreateControl()
+                    Threading.SynchronizationContext.SetSynchronizationContext(New ParkingContext(parking))
+                    body()
+                Catch ex As Exception
+                    failure = ex
+                Finally
+                    WindowsFormsSynchronizationContext.AutoInstall = True
+                End Try
+            End Sub)
+        thread.SetApartmentState(Threading.ApartmentState.STA)
+        thread.Start() : thread.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    Private Class ParkingContext
+        Inherits Threading.SynchronizationContext
+        Private ReadOnly parking As Control
+        Public Sub New(parking As Control)
+            Me.parking = parking
+        End Sub
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            parking.BeginInvoke(d, state)
+        End Sub
+        Public Overrides Sub Send(d As Threading.SendOrPostCallback, state As Object)
+            parking.Invoke(d, state)
+        End Sub
+        Public Overrides Function CreateCopy() As Threading.SynchronizationContext
+            Return Me
+        End Function
+    End Class
+
     Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 90)
         If Not TypeOf SynchronizationContext.Current Is WindowsFormsSynchronizationContext Then
             SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())

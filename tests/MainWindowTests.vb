@@ -23,7 +23,7 @@ Public Class MainWindowTests
                     WindowsFormsSynchronizationContext.AutoInstall = False
                     Dim parking As New Control()
                     parking.CreateControl()
-                    SynchronizationContext.SetSynchronizationContext(New ThreadContext(parking))
+                    SynchronizationContext.SetSynchronizationContext(New ParkingContext(parking))
                     Dim seen As New HashSet(Of Form)
                     Dim timer As New Windows.Forms.Timer With {.Interval = 100}
                     AddHandler timer.Tick,
@@ -56,23 +56,6 @@ Public Class MainWindowTests
         thread.Start() : thread.Join()
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
-
-    Private Class ThreadContext
-        Inherits SynchronizationContext
-        Private ReadOnly parking As Control
-        Public Sub New(parking As Control)
-            Me.parking = parking
-        End Sub
-        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
-            parking.BeginInvoke(d, state)
-        End Sub
-        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
-            parking.Invoke(d, state)
-        End Sub
-        Public Overrides Function CreateCopy() As SynchronizationContext
-            Return Me
-        End Function
-    End Class
 
     Private Shared Async Function Until(condition As Func(Of Boolean), Optional ms As Integer = 20000) As Task(Of Boolean)
         Dim watch = Diagnostics.Stopwatch.StartNew()

@@ -54,7 +54,7 @@ Friend Module FormTest
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    Private Class ParkingContext
+    Friend Class ParkingContext
         Inherits Threading.SynchronizationContext
         Private ReadOnly parking As Control
         Public Sub New(parking As Control)

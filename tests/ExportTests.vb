@@ -20,6 +20,7 @@ Public Class ExportTests
     Private _form As frmPesquisaN
 
     Public Sub New()
+        UseOwnContext()
         Directory.CreateDirectory(_export)
         Directory.CreateDirectory(_output)
         ' As the program's start does (qpdf into its folder); the pattern files fresh for each test.

@@ -18,12 +18,7 @@ Public Class MainWindowTests
         Dim thread As New Thread(
             Sub()
                 Try
-                    ' Mono's WindowsFormsSynchronizationContext posts to the first thread that made one, so
-                    ' a later test thread would never resume after an Await: this one posts to its own.
-                    WindowsFormsSynchronizationContext.AutoInstall = False
-                    Dim parking As New Control()
-                    parking.CreateControl()
-                    SynchronizationContext.SetSynchronizationContext(New ParkingContext(parking))
+                    UseOwnContext()
                     Dim seen As New HashSet(Of Form)
                     Dim timer As New Windows.Forms.Timer With {.Interval = 100}
                     AddHandler timer.Tick,
@@ -48,8 +43,6 @@ Public Class MainWindowTests
                     task.GetAwaiter().GetResult()
                 Catch ex As Exception
                     failure = ex
-                Finally
-                    WindowsFormsSynchronizationContext.AutoInstall = True
                 End Try
             End Sub)
         thread.SetApartmentState(ApartmentState.STA)
@@ -83,7 +76,8 @@ Public Class MainWindowTests
     Private Shared Async Function StartMain(tabCount As Integer) As Task(Of MainForm)
         Dim form As New MainForm()
         form.Show()
-        Assert.True(Await Until(Function() Tabs(form).TabCount = tabCount), "tabs opened")
+        Assert.True(Await Until(Function() Tabs(form).TabCount = tabCount AndAlso
+            Enumerable.Range(0, tabCount).All(Function(i) If(View(form, i).CoreWebView2?.Source, "about:blank") <> "about:blank")), "tabs opened")
         Return form
     End Function
 
@@ -300,10 +294,10 @@ Public Class MainWindowTests
         OnUi(Async Function()
                  Dim f = Await StartMain(1)
                  ClickItem(f, "CustasButton")
-                 Assert.True(Await Until(Function() Tabs(f).TabCount = 2 AndAlso Titles(f)(1) = "Custas"))
-                 Await Task.Delay(300)
-                 ' The injected button posts the table, as the page would.
-                 Dim raise = CType(GetType(WebView2).GetField("WebMessageReceivedEvent", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(View(f, 1)), [Delegate])
+                 ' The injected button posts the table, as the page would, once the page has loaded.
+                 Dim received = GetType(WebView2).GetField("WebMessageReceivedEvent", BindingFlags.Instance Or BindingFlags.NonPublic)
+                 Assert.True(Await Until(Function() Tabs(f).TabCount = 2 AndAlso Titles(f)(1) = "Custas" AndAlso received.GetValue(View(f, 1)) IsNot Nothing))
+                 Dim raise = CType(received.GetValue(View(f, 1)), [Delegate])
                  raise.DynamicInvoke(View(f, 1), New CoreWebView2WebMessageReceivedEventArgs(
                      "TABLE:<table class='TabelaMain'><tr><th colspan='2'>Detalhe do Pedido</th></tr><tr><td>Taxa de justiça</td><td>102,00 &euro;</td></tr></table>"))
                  Assert.True(Await Until(Function() Application.OpenForms.OfType(Of CustasForm).Any()), "table form")

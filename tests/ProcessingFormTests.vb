@@ -10,6 +10,7 @@ Public Class ProcessingFormTests
     Private ReadOnly avulsos As String = Path.Combine(Path.GetDirectoryName(GetType(ProcessingForm).Assembly.Location), "avulsos")
 
     Public Sub New()
+        UseOwnContext()
         form.Show()
         Pump(Function() form.IsHandleCreated, 5)
         For Each old In Directory.GetFiles(avulsos, "Lista001_*")

@@ -28,53 +28,39 @@ Friend Module FormTest
         Return answerer
     End Function
 
-    ''' <summary>Runs the message loop until done() or the time is up.</summary>
     ''' <summary>
-    ''' Runs body on a new STA thread whose Await continuations come back to it: Mono's
-    ''' WindowsFormsSynchronizationContext posts to the first thread that made one.
+    ''' Puts on this thread a context whose Await continuations come back to it: Mono's
+    ''' WindowsFormsSynchronizationContext posts to the thread that first touched it, which may be gone.
     ''' </summary>
-    Sub OnOwnUiThread(body As Action)
-        Dim failure As Exception = Nothing
-        Dim thread As New Threading.Thread(
-            Sub()
-                Try
-                    WindowsFormsSynchronizationContext.AutoInstall = False
-                    Dim parking As New Control()
-                    parking.CreateControl()
-                    Threading.SynchronizationContext.SetSynchronizationContext(New ParkingContext(parking))
-                    body()
-                Catch ex As Exception
-                    failure = ex
-                Finally
-                    WindowsFormsSynchronizationContext.AutoInstall = True
-                End Try
-            End Sub)
-        thread.SetApartmentState(Threading.ApartmentState.STA)
-        thread.Start() : thread.Join()
-        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    Sub UseOwnContext()
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        Dim current = TryCast(SynchronizationContext.Current, ParkingContext)
+        If current IsNot Nothing AndAlso Not current.Parking.InvokeRequired Then Return
+        Dim parking As New Control()
+        parking.CreateControl()
+        SynchronizationContext.SetSynchronizationContext(New ParkingContext(parking))
     End Sub
 
     Friend Class ParkingContext
-        Inherits Threading.SynchronizationContext
-        Private ReadOnly parking As Control
+        Inherits SynchronizationContext
+        Public ReadOnly Parking As Control
         Public Sub New(parking As Control)
-            Me.parking = parking
+            Me.Parking = parking
         End Sub
-        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
-            parking.BeginInvoke(d, state)
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            Parking.BeginInvoke(d, state)
         End Sub
-        Public Overrides Sub Send(d As Threading.SendOrPostCallback, state As Object)
-            parking.Invoke(d, state)
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            Parking.Invoke(d, state)
         End Sub
-        Public Overrides Function CreateCopy() As Threading.SynchronizationContext
+        Public Overrides Function CreateCopy() As SynchronizationContext
             Return Me
         End Function
     End Class
 
+    ''' <summary>Runs the message loop until done() or the time is up.</summary>
     Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 90)
-        If Not TypeOf SynchronizationContext.Current Is WindowsFormsSynchronizationContext Then
-            SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        End If
+        UseOwnContext()
         Dim deadline = Date.Now.AddSeconds(seconds)
         Do Until done() OrElse Date.Now > deadline
             Application.DoEvents()
@@ -141,6 +127,7 @@ Public Class RegistoPdTests
     Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
 
     Public Sub New()
+        UseOwnContext()
         SetConfig("strHeaderExport", exportFolder) ' a folder of the user's own, not the scripts' temp folder
         If Directory.Exists(InstallationManager.TempPath) Then Directory.Delete(InstallationManager.TempPath, True)
         Directory.CreateDirectory(InstallationManager.TempPath) ' as the program's start makes it

@@ -167,6 +167,9 @@ Public Class MainWindowTests
                  Assert.True(Await Until(Function() f.IsDisposed))
                  Assert.True(views.All(Function(v) v.IsDisposed))
              End Function)
+        ' Mono posts Application.Exit's WM_QUIT to the thread that first opened a window (here, the
+        ' runner's); taken off here so that its next dialog does not end at once.
+        Application.DoEvents()
     End Sub
 
     <Fact>

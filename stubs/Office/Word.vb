@@ -251,9 +251,10 @@ Namespace Microsoft.Office.Interop.Word
         Public Property LineSpacingRule As WdLineSpacing
     End Class
 
-    Public Class Paragraphs
-        Private ReadOnly _list As List(Of Paragraph)
-        Friend Sub New(list As List(Of Paragraph))
+    ''' <summary>A collection counted from 1, as Word's are.</summary>
+    Public MustInherit Class OneBasedCollection(Of T)
+        Private ReadOnly _list As List(Of T)
+        Friend Sub New(list As List(Of T))
             _list = list
         End Sub
         Public ReadOnly Property Count As Integer
@@ -261,11 +262,18 @@ Namespace Microsoft.Office.Interop.Word
                 Return _list.Count
             End Get
         End Property
-        Default Public ReadOnly Property Item(Index As Integer) As Paragraph
+        Default Public ReadOnly Property Item(Index As Integer) As T
             Get
                 Return _list(Index - 1)
             End Get
         End Property
+    End Class
+
+    Public Class Paragraphs
+        Inherits OneBasedCollection(Of Paragraph)
+        Friend Sub New(list As List(Of Paragraph))
+            MyBase.New(list)
+        End Sub
     End Class
 
     Public Class Paragraph
@@ -368,20 +376,10 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class InlineShapes
-        Private ReadOnly _list As List(Of InlineShape)
+        Inherits OneBasedCollection(Of InlineShape)
         Friend Sub New(list As List(Of InlineShape))
-            _list = list
+            MyBase.New(list)
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-        Default Public ReadOnly Property Item(Index As Integer) As InlineShape
-            Get
-                Return _list(Index - 1)
-            End Get
-        End Property
     End Class
 
     Public Class InlineShape

@@ -60,7 +60,6 @@ Friend Module FormTest
 
     ''' <summary>Runs the message loop until done() or the time is up.</summary>
     Sub Pump(done As Func(Of Boolean), Optional seconds As Integer = 90)
-        UseOwnContext()
         Dim deadline = Date.Now.AddSeconds(seconds)
         Do Until done() OrElse Date.Now > deadline
             Application.DoEvents()

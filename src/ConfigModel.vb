@@ -7,7 +7,7 @@ Imports System.IO
 ''' </summary>
 Public Class ConfigModel
     Public Property Export As String = InstallationManager.TempPath
-    Public Property Output As String = "C:\_HabilusMail"
+    Public Property Output As String = InstallationManager.HabilusMailPath
     Public Property Qpdf As String = InstallationManager.QpdfPath
     Public Property UnidadeComarca As String = "Circunscrição Exemplo"
     Public Property UnidadeNucleo As String = "Polo Exemplo"

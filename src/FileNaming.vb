@@ -22,13 +22,13 @@ Public NotInheritable Class FileNaming
     End Function
 
     ''' <summary>
-    ''' Garante que um caminho termina com backslash.
+    ''' Garante que um caminho termina com o separador de pastas do sistema (backslash no Windows).
     ''' </summary>
     Public Shared Function EnsureTrailingBackslash(path As String) As String
         ' Null and empty paths are returned unchanged, not turned into "\".
         If String.IsNullOrEmpty(path) Then Return path
-        If path(path.Length - 1) <> "\"c Then
-            Return path & "\"
+        If path(path.Length - 1) <> IO.Path.DirectorySeparatorChar Then
+            Return path & IO.Path.DirectorySeparatorChar
         End If
         Return path
     End Function

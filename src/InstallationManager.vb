@@ -158,13 +158,13 @@ Public Class InstallationManager
     End Sub
 
     Private Shared Function WithTrailingSlash(path As String) As String
-        ' "C:\App\temp" becomes "C:\App\temp\". An empty path or one already ending in a backslash
-        ' is returned unchanged.
-        If String.IsNullOrEmpty(path) OrElse path.EndsWith("\") Then
+        ' "C:\App\temp" becomes "C:\App\temp\" (the platform's separator). An empty path or one
+        ' already ending in it is returned unchanged.
+        If String.IsNullOrEmpty(path) OrElse path.EndsWith(IO.Path.DirectorySeparatorChar) Then
             Return path
         End If
 
-        Return path & "\"
+        Return path & IO.Path.DirectorySeparatorChar
     End Function
 
     ''' <summary>

@@ -73,8 +73,9 @@ Partial Public Class MainForm
         ' stored. The reloaded values are used as they are, without a second check.
         If String.IsNullOrEmpty(credentials.Item1) Or String.IsNullOrEmpty(credentials.Item2) Then
             ' If no credentials found, open the settings window
-            Dim settingsForm As New SettingsForm()
-            settingsForm.ShowDialog()
+            Using settingsForm As New SettingsForm()
+                settingsForm.ShowDialog()
+            End Using
             ' Reload credentials after settings form closes
             credentials = SecureCredentialsManager.GetCredentials()
         End If

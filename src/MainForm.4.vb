@@ -191,6 +191,8 @@ Partial Public Class MainForm
     Private Sub WebView2_DownloadStarting(sender As Object, e As CoreWebView2DownloadStartingEventArgs)
         Dim exportFolder As String = AppConfig.GetString("strHeaderExport", InstallationManager.TempPath)
         Directory.CreateDirectory(exportFolder)
+        ' Each message starts from an empty export folder (Registo PD keeps its own folder rules).
+        If Not frmDigitalizacao.IsActive Then Array.ForEach(Directory.GetFiles(exportFolder), AddressOf File.Delete)
         e.ResultFilePath = Path.Combine(exportFolder, Path.GetFileName(e.ResultFilePath))
         Dim operation = e.DownloadOperation
         AddHandler operation.StateChanged,

@@ -689,10 +689,19 @@ Partial Public Class frmPesquisaN
         End Try
     End Sub
 
+    ' Mono raises Enter on the page again for each focus move inside it; the saved pattern is
+    ' loaded only when the focus comes from outside the page, as on .NET.
+    Private focusInTabPage8 As Boolean
+
     ' Handle tab entering to load configuration
     Private Sub TabPage8_Enter(sender As Object, e As EventArgs) Handles TabPage8.Enter
         ' Load the saved pattern
-        CarregarPadraoReferenciaSalvo()
+        If Not focusInTabPage8 Then CarregarPadraoReferenciaSalvo()
+        focusInTabPage8 = True
+    End Sub
+
+    Private Sub TabPage8_Leave(sender As Object, e As EventArgs) Handles TabPage8.Leave
+        focusInTabPage8 = False
     End Sub
 
 #End Region

@@ -231,7 +231,11 @@ Public Class ExportTests
     <Fact>
     Public Sub Job14_LocalPdf_CopiedDetectedStampedShown()
         _pickFile = MakePdf(Path.Combine(_dir, "Digitalizado.pdf"), "Auto de noticia 55/24.0PBPRT com a referencia 911122233")
-        Dim form = OpenForm(show:=True)
+        ' Gravar first: the folders come back from config.txt with their trailing separator.
+        Click(OpenForm(show:=True), "btnSave")
+        frmPesquisaN.ShowForm()
+        Dim form = frmPesquisaN.Instance
+        _form = form
         Click(form, "btnLocalFolder")
         PumpUntil(Function() Find(Of TabControl)(form, "TabControl1").SelectedTab.Name = "TabPage6")
 
@@ -273,10 +277,14 @@ Public Class ExportTests
         Dim form = OpenForm(show:=True)
         Find(Of TextBox)(form, "txtStrHeaderUnidadeComarca").Text = "Comarca de Teste"
         Find(Of CheckBox)(form, "chkSkipMergePDF").Checked = True
-        ' Reference pattern: build, test, save.
+        ' Reference pattern: build, test, save, the focus moving inside the tab as a user's does.
+        Find(Of TabControl)(form, "TabControl1").SelectedTab = Find(Of TabPage)(form, "TabPage2")
+        Find(Of TabControl)(form, "Tab2").SelectedTab = Find(Of TabPage)(form, "TabPage8")
+        Find(Of TextBox)(form, "txtExemploReferencia").Focus()
         Find(Of TextBox)(form, "txtExemploReferencia").Text = "912345678"
         Find(Of ComboBox)(form, "cboTipoReferencia").SelectedIndex = 1
         Click(form, "btnGerarPadrao")
+        Find(Of TextBox)(form, "txtTestarTexto").Focus()
         Find(Of TextBox)(form, "txtTestarTexto").Text = "ref 912345678 e 812345678"
         Click(form, "btnTestarPadrao")
         Assert.StartsWith("Encontradas 1 referências:", Find(Of TextBox)(form, "txtResultadoTeste").Text)

@@ -110,8 +110,10 @@ Public Class MainWindowTests
     <Fact>
     Public Sub Job1_FirstRunAsksForTheAccountThenOpensMainAndExtraTabs()
         Setup(Nothing, Nothing)
+        Dim settings As Form = Nothing
         dialogs(GetType(SettingsForm)) =
             Sub(s)
+                settings = s
                 Find(Of TextBox)(s, "txtMainEmail").Text = "joao.silva@tribunais.org.pt"
                 Find(Of TextBox)(s, "txtMainPassword").Text = "segredo"
                 Find(Of TextBox)(s, "txtAdditionalEmail").Text = "seccao@tribunais.org.pt"
@@ -120,6 +122,8 @@ Public Class MainWindowTests
             End Sub
         OnUi(Async Function()
                  Dim f = Await StartMain(2)
+                 ' Disposed, so no finalizer of it runs later (Mono's fails and ends the program).
+                 Assert.True(settings.IsDisposed)
                  Assert.Equal({"joao.silva", "seccao"}, Titles(f))
                  Assert.Equal("https://outlook.office.com/mail/seccao@tribunais.org.pt/", View(f, 1).CoreWebView2.Source)
                  Assert.Same(f, MainForm.Instance)
@@ -264,6 +268,11 @@ Public Class MainWindowTests
                  Assert.Equal("1234/24.5PBLSB", frmPesquisaN.Instance.DetectedNuipc)
                  Assert.True(File.Exists(Path.Combine(Work, "export", "001-email.mht")))
                  Assert.False(CBool(Priv(f, "_isDownloadInProgress")))
+                 frmPesquisaN.Instance.Close()
+                 ' The next message starts from an empty export folder.
+                 Await f.AddNewTab(New Uri(Fixture("segunda.eml", Email.Replace("1234/", "5678/"))).AbsoluteUri, "segunda", False)
+                 Assert.True(Await Until(Function() frmPesquisaN.IsActive AndAlso frmPesquisaN.Instance.DetectedNuipc = "5678/24.5PBLSB"), "second message")
+                 Assert.Equal({"001-email.mht"}, Directory.GetFiles(Path.Combine(Work, "export")).Select(AddressOf Path.GetFileName))
                  frmPesquisaN.Instance.Close()
                  f.Dispose()
              End Function)

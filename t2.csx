@@ -1,1 +1,0 @@
-System.Console.WriteLine(string.Join(",", System.IO.Directory.GetFiles("/tmp/x/ci", "*.pdf")));

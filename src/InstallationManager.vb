@@ -160,11 +160,7 @@ Public Class InstallationManager
     Private Shared Function WithTrailingSlash(path As String) As String
         ' "C:\App\temp" becomes "C:\App\temp\" (the platform's separator). An empty path or one
         ' already ending in it is returned unchanged.
-        If String.IsNullOrEmpty(path) OrElse path.EndsWith(IO.Path.DirectorySeparatorChar) Then
-            Return path
-        End If
-
-        Return path & IO.Path.DirectorySeparatorChar
+        Return FileNaming.EnsureTrailingBackslash(path)
     End Function
 
     ''' <summary>

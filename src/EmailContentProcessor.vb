@@ -627,10 +627,9 @@ Public Class EmailContentProcessor
 
             ' Create a new message with our multipart/related body
             Dim newMessage As New MimeMessage()
-            ' From(0) throws on an empty From list; the catch below logs it and no .mht is
-            ' written. Only the first sender, To and Subject are copied, while Cc and Date
-            ' appear only in the HTML header.
-            newMessage.From.Add(message.From(0))
+            ' Only the first sender (none when the From list is empty), To and Subject are
+            ' copied, while Cc and Date appear only in the HTML header.
+            newMessage.From.AddRange(message.From.Take(1))
             newMessage.To.AddRange(message.To)
             newMessage.Subject = message.Subject
             newMessage.Body = relatedBody
@@ -678,9 +677,8 @@ Public Class EmailContentProcessor
     End Function
 
     ''' <summary>
-    ''' Identity is MIME type plus filename plus ContentId only. Parts equal in all three count
-    ''' as one: with two unnamed application/pdf parts that have no ContentId, the second is
-    ''' skipped. Multiparts get just their MIME type, e.g. "multipart/alternative".
+    ''' Identity is MIME type plus filename plus ContentId and the part object itself, so only
+    ''' the same part met again (in BodyParts and in Attachments) counts as one.
     ''' </summary>
     Private Function GetPartIdentifier(part As MimeEntity) As String
         Dim identifier As New StringBuilder()
@@ -700,6 +698,7 @@ Public Class EmailContentProcessor
                 identifier.Append("_").Append(currentPart.ContentId)
             End If
         End If
+        identifier.Append("_").Append(System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(part))
 
         Return identifier.ToString()
     End Function
@@ -1019,10 +1018,10 @@ Public Class EmailContentProcessor
         filePath = TruncateFilePath(filePath, 255)
 
         While File.Exists(filePath)
-            Dim newFilename As String = $"{filenameWithoutExt}_{index}{extension}"
-            filePath = Path.Combine(dirName, newFilename)
-            ' Ensure the new file path is also within the 255 character limit
-            filePath = TruncateFilePath(filePath, 255)
+            ' The base name is shortened before the suffix is added, so the suffix stays and the
+            ' new file path is also within the 255 character limit
+            Dim newFilename As String = Path.GetFileNameWithoutExtension(TruncateFilePath(Path.Combine(dirName, filenameWithoutExt & extension), 255 - $"_{index}".Length))
+            filePath = Path.Combine(dirName, $"{newFilename}_{index}{extension}")
             index += 1
         End While
 
@@ -1104,6 +1103,8 @@ Public Class EmailContentProcessor
                 AppLogger.[Error](($"Error processing embedded EML file {emlFile}: {ex.Message}"))
             End Try
         Next
+        ' An attached email's own attached emails are moved up here while it is processed: take them too.
+        If Directory.GetFiles(outputFolder, "*", SearchOption.AllDirectories).Where(Function(f) Path.GetExtension(f).ToLower() = ".eml").Except(embeddedEmlFiles).Any() Then ProcessEmbeddedEmlFiles(outputFolder)
     End Sub
 
     Private Sub ProcessEmbeddedMessageContent(message As MimeMessage, outputFolder As String, emlFilePath As String)
@@ -1128,11 +1129,11 @@ Public Class EmailContentProcessor
 
             ' Get the HTML body content
             If message.HtmlBody IsNot Nothing Then
-                ' Unlike the top-level email, the body is used as is: there is no
-                ' SimplifyHtml, and plain text is neither encoded nor wrapped in <pre>.
+                ' Unlike the top-level email, the HTML body is used as is: there is no
+                ' SimplifyHtml. Plain text is encoded and wrapped in <pre> as there.
                 bodyContent = message.HtmlBody
             ElseIf message.TextBody IsNot Nothing Then
-                bodyContent = message.TextBody
+                bodyContent = "<pre>" & HttpUtility.HtmlEncode(message.TextBody) & "</pre>"
             End If
 
             ' Handle both regular and embedded email processing

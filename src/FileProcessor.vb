@@ -208,8 +208,8 @@ Public Class FileProcessor
                     Case ".ppt", ".pptx" : ConverterPowerPoint.ConvertPowerPointToPDF(filePath, outputPDFPath, _office?.PptApp)
                     Case ".jpg", ".jpeg", ".bmp", ".gif", ".png", ".svg", ".webp", ".tif", ".tiff", ".emf", ".wmf", ".dib", ".rle", ".ico", ".icon", ".pcx", ".eps", ".raw"
                         ConverterImage.ConvertImageToPDF(filePath, outputPDFPath, _office?.WordApp)
-                    ' Archives are expanded into a temporary subfolder, and the resulting PDFs are
-                    ' moved up into outputFolderPath.
+                    ' Archives are expanded into a temporary subfolder, and the resulting PDFs and
+                    ' audio/video files are moved up into outputFolderPath.
                     Case ".zip", ".7z", ".rar" : ProcessArchiveFile(filePath, outputFolderPath)
                     Case Else
                         AppLogger.Info($"Unsupported file type: {extension}")
@@ -274,7 +274,8 @@ Public Class FileProcessor
             End If
         Next
 
-        For Each pdfFile As String In Directory.GetFiles(directoryPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf")
+        ' Audio and video go up with the PDFs, so MoveAudioVideoFiles finds them in the export folder.
+        For Each pdfFile As String In Directory.GetFiles(directoryPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf" OrElse MediaTypes.IsAudioVideo(f))
             Dim destPath As String = Path.Combine(mainDir, Path.GetFileName(pdfFile))
             Try
                 ' Existing PDFs are never overwritten. A clash on "a.pdf" becomes "a (1).pdf",
@@ -561,14 +562,13 @@ Public Class FileProcessor
     Public Sub MergeWithQPDF(ByVal pdfFiles As String(), ByVal outputPath As String)
         Dim qpdfPath = Path.Combine(_qpdfPath, "qpdf.exe")
 
+        ' Starts as the input list in the same order. Only files that need a password get
+        ' their entry swapped for the decrypted copy.
+        Dim decryptedFiles As New List(Of String)(pdfFiles)
         Try
             If Not File.Exists(qpdfPath) Then
                 Throw New FileNotFoundException($"QPDF not found at: {qpdfPath}")
             End If
-
-            ' Starts as the input list in the same order. Only files that need a password get
-            ' their entry swapped for the decrypted copy.
-            Dim decryptedFiles As New List(Of String)(pdfFiles)
 
             ' Handle password-protected files
             For i As Integer = 0 To pdfFiles.Length - 1
@@ -601,17 +601,17 @@ Public Class FileProcessor
                     End With
 
                     decryptProcess.Start()
-                    ' ReadToEnd returns only when qpdf closes its output, normally at exit. The 60
-                    ' s limit below counts only the time after that.
-                    Dim decryptOutput = decryptProcess.StandardOutput.ReadToEnd()
-                    Dim decryptError = decryptProcess.StandardError.ReadToEnd()
+                    ' Both outputs are read in the background, so neither pipe fills up while the
+                    ' 60 s limit below runs.
+                    Dim decryptOutput = decryptProcess.StandardOutput.ReadToEndAsync()
+                    Dim decryptError = decryptProcess.StandardError.ReadToEndAsync()
                     If Not decryptProcess.WaitForExit(60000) Then
                         decryptProcess.Kill()
                         Throw New TimeoutException($"Decryption timed out for {pdfFiles(i)}")
                     End If
 
                     If decryptProcess.ExitCode <> 0 Then
-                        Throw New Exception($"Decryption failed for {pdfFiles(i)}: {decryptError}")
+                        Throw New Exception($"Decryption failed for {pdfFiles(i)}: {decryptError.Result}")
                     End If
 
                     AppLogger.Info($"Decrypted {pdfFiles(i)} to {decryptedFile}")
@@ -638,8 +638,8 @@ Public Class FileProcessor
                 .CreateNoWindow = True
             End With
             mergeProcess.Start()
-            Dim mergeOutput = mergeProcess.StandardOutput.ReadToEnd()
-            Dim errorOutput = mergeProcess.StandardError.ReadToEnd()
+            Dim mergeOutput = mergeProcess.StandardOutput.ReadToEndAsync()
+            Dim errorOutput = mergeProcess.StandardError.ReadToEndAsync()
 
             If Not mergeProcess.WaitForExit(60000) Then
                 mergeProcess.Kill()
@@ -647,7 +647,7 @@ Public Class FileProcessor
             End If
 
             If mergeProcess.ExitCode <> 0 Then
-                Throw New Exception($"Merge failed: {errorOutput}")
+                Throw New Exception($"Merge failed: {errorOutput.Result}")
             End If
 
             If File.Exists(outputPath) Then
@@ -658,10 +658,17 @@ Public Class FileProcessor
                 Throw New Exception("Output file not created")
             End If
 
+        Catch ex As Exception
+            AppLogger.Error($"MergeWithQPDF Error: {ex.Message}")
+            If ex.InnerException IsNot Nothing Then
+                AppLogger.Error($"Inner Exception: {ex.InnerException.Message}")
+            End If
+            Throw
+        Finally
             ' Clean up decrypted temporary files
             For Each tempFile As String In decryptedFiles
-                ' The suffix limits cleanup to the temporary copies. This cleanup only runs after
-                ' the merge succeeded.
+                ' The suffix limits cleanup to the temporary copies. This cleanup also runs when
+                ' the merge failed, so no decrypted copy is merged again in the next batch.
                 If tempFile.EndsWith("_decrypted.pdf") AndAlso File.Exists(tempFile) Then
                     Try
                         File.Delete(tempFile)
@@ -671,13 +678,6 @@ Public Class FileProcessor
                     End Try
                 End If
             Next
-
-        Catch ex As Exception
-            AppLogger.Error($"MergeWithQPDF Error: {ex.Message}")
-            If ex.InnerException IsNot Nothing Then
-                AppLogger.Error($"Inner Exception: {ex.InnerException.Message}")
-            End If
-            Throw
         End Try
     End Sub
 

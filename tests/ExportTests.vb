@@ -132,6 +132,46 @@ Public Class ExportTests
         Assert.Equal(("123/24.5JAPRT", "912345678"), (form.DetectedNuipc, form.DetectedRef))
     End Sub
 
+    ''' <summary>Two attached emails, the first with its own attached email and a plain-text body.</summary>
+    <Fact>
+    Public Sub Job12_EmbeddedEmails_EachSavedAndSearchedWithItsTextEncoded()
+        Dim deepest As New BodyBuilder With {.TextBody = "Processo 11/22.3GBLSB"}
+        Dim first As New BodyBuilder With {.TextBody = "Ver <anexo>" & vbCrLf & "linha"}
+        first.Attachments.Add(New MessagePart With {.Message = Mail("fundo", deepest)})
+        Dim second As New BodyBuilder With {.TextBody = "Processo 44/25.6PAVNG"}
+        Dim outer As New BodyBuilder With {.HtmlBody = "<p>Dois emails</p>"}
+        outer.Attachments.Add(New MessagePart With {.Message = Mail("um", first)})
+        outer.Attachments.Add(New MessagePart With {.Message = Mail("dois", second)})
+        Dim eml = Path.Combine(_export, "download.eml")
+        Mail("Pedido", outer).WriteTo(eml)
+
+        Dim form = OpenForm()
+        Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), _export, eml)
+
+        Assert.Equal({"11/22.3GBLSB", "44/25.6PAVNG"}, form.DetectedNuipcList.OrderBy(Function(s) s))
+        Assert.Empty(Directory.GetFiles(_export, "*.eml"))
+        Assert.Contains(Directory.GetFiles(_export, "999-MSG_email*.mht"), Function(f) File.ReadAllText(f).Contains("<pre>Ver &lt;anexo&gt;"))
+    End Sub
+
+    ''' <summary>An attachment whose path runs past 255 characters, saved twice into one folder.</summary>
+    <Fact>
+    Public Sub Job12_LongPathSavedTwice_SecondGetsASuffixWithinTheLimit()
+        Dim deep = Directory.CreateDirectory(Path.Combine(_export, New String("d"c, 60), New String("e"c, 60))).FullName
+        Dim body As New BodyBuilder With {.TextBody = "Segue"}
+        body.Attachments.Add(New String("n"c, 100) & ".txt", System.Text.Encoding.UTF8.GetBytes("nota"))
+        Dim form = OpenForm()
+        For Each round In {1, 2}
+            Dim eml = Path.Combine(deep, "download.eml")
+            Mail("Pedido", body).WriteTo(eml)
+            Dim run = Task.Run(Sub() Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), deep, eml))
+            Assert.True(run.Wait(30000), "saving did not end")
+        Next
+        Dim saved = Directory.GetFiles(deep, "*nnn*").OrderBy(Function(f) f.Length).ToArray()
+        Assert.Equal(2, saved.Length)
+        Assert.All(saved, Sub(f) Assert.True(f.Length <= 255))
+        Assert.EndsWith("_1.txt", saved(1))
+    End Sub
+
     ' ---- job 13 ------------------------------------------------------------------------------
 
     <Fact>
@@ -211,6 +251,48 @@ Public Class ExportTests
             Assert.Equal({"primeira", "segunda", "terceira"}, PdfText(run.Result).Split({" "c}, StringSplitOptions.RemoveEmptyEntries))
             Assert.False(File.Exists(Path.Combine(_export, "01-a_decrypted.pdf")))
         End If
+    End Sub
+
+    ''' <summary>
+    ''' qpdf's error paths: a later file's wrong password leaves no decrypted copy behind; warnings
+    ''' beyond a pipe's buffer (many damaged inputs) still let the merge end.
+    ''' </summary>
+    <Fact>
+    Public Sub Job13_Qpdf_FailedDecryptionLeavesNoCopy_ManyWarningsStillMerge()
+        MakePdf(Path.Combine(_dir, "aberto.pdf"), "primeira")
+        Process.Start("qpdf", $"--encrypt segredo dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "01-a.pdf")}""").WaitForExit()
+        Process.Start("qpdf", $"--encrypt outra dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "02-b.pdf")}""").WaitForExit()
+        Dim form = OpenForm()
+        Find(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 9"
+        Dim run = New FileProcessor(form).SaveAndMergeEmailsAsync()
+        PumpUntil(Function() run.IsCompleted)
+        Assert.Equal("", run.Result)
+        Assert.Empty(Directory.GetFiles(_export, "*_decrypted.pdf"))
+
+        File.Delete(Path.Combine(_export, "02-b.pdf"))
+        Dim damaged = File.ReadAllText(MakePdf(Path.Combine(_dir, "x.pdf"), "x")).Replace("startxref", "")
+        For i = 1 To 300
+            File.WriteAllText(Path.Combine(_export, $"{i + 100}-danificado.pdf"), damaged)
+        Next
+        run = New FileProcessor(form).SaveAndMergeEmailsAsync()
+        PumpUntil(Function() run.IsCompleted)
+        Assert.Equal(Path.Combine(_output, "REG 9.pdf"), run.Result)
+    End Sub
+
+    ''' <summary>Audio in an archive goes to the output folder, as audio beside the email does.</summary>
+    <Fact>
+    Public Sub Job13_AudioInAnArchive_ReachesTheOutputFolder()
+        MakePdf(Path.Combine(_export, "01-oficio.pdf"), "oficio")
+        Using zip = System.IO.Compression.ZipFile.Open(Path.Combine(_export, "02-gravacao.zip"), System.IO.Compression.ZipArchiveMode.Create)
+            Using w As New StreamWriter(zip.CreateEntry("audiencia.mp3").Open())
+                w.Write("ID3")
+            End Using
+        End Using
+        Dim form = OpenForm()
+        Find(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 9"
+        Dim run = New FileProcessor(form).SaveAndMergeEmailsAsync()
+        PumpUntil(Function() run.IsCompleted)
+        Assert.True(File.Exists(Path.Combine(_output, "audiencia.mp3")))
     End Sub
 
     <Fact>

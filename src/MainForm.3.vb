@@ -28,25 +28,33 @@ Partial Public Class MainForm
                 ' Retrieve the secure password from Windows credentials
                 Dim mySecurePassword = SecureCredentialsManager.GetCredentials()
     
-                ' The user name and password are taken once here. Every basic-auth challenge from
-                ' this view then gets them, with the second item of the stored credentials as the
-                ' password.
-                AddHandler webView.CoreWebView2.BasicAuthenticationRequested, _
+                ' The user name and password are taken once here. A basic-auth challenge from the
+                ' Custas site's own host then gets them, with the second item of the stored
+                ' credentials as the password; other hosts get the browser's own prompt. Each
+                ' navigation replaces the handler the view had.
+                Dim custasHost As String = New Uri(AppConfig.GetString("custas_url")).Host
+                Dim oldAuthHandler As EventHandler(Of CoreWebView2BasicAuthenticationRequestedEventArgs) = Nothing
+                If custasAuthHandlers.TryGetValue(webView.CoreWebView2, oldAuthHandler) Then RemoveHandler webView.CoreWebView2.BasicAuthenticationRequested, oldAuthHandler
+                custasAuthHandlers(webView.CoreWebView2) =
                     Sub(s, authEvent)
+                        If New Uri(authEvent.Uri).Host <> custasHost Then Return
                         ' Use the current Windows user and the retrieved secure password
                         authEvent.Response.UserName = currentWindowsUser
                         authEvent.Response.Password = mySecurePassword.Item2
                     End Sub
+                AddHandler webView.CoreWebView2.BasicAuthenticationRequested, custasAuthHandlers(webView.CoreWebView2)
 
                 webView.CoreWebView2.Settings.IsPasswordAutosaveEnabled = True
                 webView.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = True
                 
                 ' Now inject the export button script with logging
                 LogCustasMessage("Injecting export button script")
+                RemoveHandler webView.WebMessageReceived, AddressOf Custas_WebMessageReceived
                 AddHandler webView.WebMessageReceived, AddressOf Custas_WebMessageReceived
                 ' The handler is attached before the script runs so the LOG messages the script
-                ' posts while it is injected are received. Every message starts with LOG: or
-                ' TABLE:, which is how the handler tells progress notes from the exported table.
+                ' posts while it is injected are received; taken off first, so a reload leaves one.
+                ' Every message starts with LOG: or TABLE:, which is how the handler tells progress
+                ' notes from the exported table.
                 ' The script checks for an existing exportButton, so running it again on the same
                 ' page adds no second button. The first table matching the class, the id or the
                 ' first-row text wins, and the page is searched before its iframes. Reading a
@@ -141,11 +149,16 @@ Partial Public Class MainForm
         End If
     End Sub
 
+    ' Each Custas view's basic-auth handler, replaced on every navigation.
+    Private ReadOnly custasAuthHandlers As New Dictionary(Of CoreWebView2, EventHandler(Of CoreWebView2BasicAuthenticationRequestedEventArgs))
+    ' Set once the close has sent the final stats and cleaned up.
+    Private _closeCleanedUp As Boolean
+
     Protected Overrides Async Sub OnFormClosing(e As FormClosingEventArgs)
         ' Add this check before showing the confirmation dialog
-        If e.CloseReason = CloseReason.WindowsShutDown Then
+        If e.CloseReason = CloseReason.WindowsShutDown OrElse _closeCleanedUp Then
             ' On Windows shutdown no stats are sent and no cleanup runs, so shutdown is not held
-            ' up.
+            ' up. The close that Application.Exit raises after cleanup goes straight on.
             Return
         End If
 
@@ -198,6 +211,7 @@ Partial Public Class MainForm
                     CType(page.Controls(0), WebView2).Dispose()
                 End If
             Next
+            _closeCleanedUp = True
 
             ' Explicitly close the application if user chose to close
             If e.CloseReason = CloseReason.UserClosing Then

@@ -173,7 +173,9 @@ Public Class OutlookMsgProcessor
     ' Call this method when you're done processing all MSG files
     Public Shared Sub CleanupOutlookApp()
         If _outlookApp IsNot Nothing Then
-            _outlookApp.Quit()
+            ' The cast to _Application selects the Quit method, because Quit is also an event
+            ' name on Outlook.Application.
+            DirectCast(_outlookApp, _Application).Quit()
             ConverterExcel.SafeReleaseComObject(_outlookApp)
             ' Clearing the field makes the next OutlookApp access start a new instance.
             _outlookApp = Nothing

@@ -54,6 +54,7 @@ Partial Class PasswordPromptForm
         Me.txtPassword.Name = "txtPassword"
         Me.txtPassword.Size = New System.Drawing.Size(257, 20)
         Me.txtPassword.TabIndex = 0
+        Me.txtPassword.UseSystemPasswordChar = True
         '
         'btnOK
         '

@@ -12,11 +12,15 @@ Public Class SecureCredentialsManager
     Public Shared Sub SaveCredentials(email As String, password As String)
         If Not Directory.Exists(ConfigPath) Then Directory.CreateDirectory(ConfigPath)
 
-        ' Generate random entropy
+        ' Random entropy is made once and then kept: the additional accounts are encrypted with it too
         Dim entropy(15) As Byte
-        Using rng As New RNGCryptoServiceProvider()
-            rng.GetBytes(entropy)
-        End Using
+        If File.Exists(EntropyFile) Then
+            entropy = File.ReadAllBytes(EntropyFile)
+        Else
+            Using rng As New RNGCryptoServiceProvider()
+                rng.GetBytes(entropy)
+            End Using
+        End If
 
         ' Encrypt credentials
         Dim combined = String.Format("{0}|{1}", email, password)
@@ -51,7 +55,7 @@ Public Class SecureCredentialsManager
         ' Ensure entropy file exists
         If Not File.Exists(EntropyFile) Then
             AppLogger.Info("Entropy file not found. Cannot save additional accounts.")
-            Return
+            Throw New InvalidOperationException("Guarde primeiro as credenciais da conta principal.")
         End If
 
         Try
@@ -65,6 +69,7 @@ Public Class SecureCredentialsManager
             File.WriteAllBytes(AdditionalAccountsFile, encrypted)
         Catch ex As Exception
             AppLogger.Error($"Error saving additional accounts: {ex.Message}", Nothing)
+            Throw
         End Try
     End Sub
 

@@ -205,9 +205,9 @@ Public Class SettingsForm
             If openFileDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 Dim jsonString = File.ReadAllText(openFileDialog.FileName)
                 ' The file is read and parsed before the question below is asked, so a file that
-                ' cannot be read or parsed leaves the list untouched. A JSON null yields Nothing,
-                ' and the loop then throws into the Catch.
+                ' cannot be read or parsed, or holds a JSON null, leaves the list untouched.
                 Dim importedAccounts = JsonSerializer.Deserialize(Of List(Of AccountData))(jsonString)
+                If importedAccounts Is Nothing Then Throw New JsonException("O ficheiro não contém uma lista de contas.")
 
                 Dim result = MessageBox.Show("Deseja substituir as contas existentes?" & vbNewLine &
                                                "Sim - Substituir todas as contas" & vbNewLine &

@@ -73,8 +73,9 @@ Public Class StatsTracker
         End Try
     End Sub
   
-    Private Sub ResetStats()
-        My.Settings.ExecuteCount = 0
+    Private Sub ResetStats(sentCount As Integer)
+        ' Runs counted while the post was under way are kept for the next send.
+        My.Settings.ExecuteCount -= sentCount
         My.Settings.LastSync = DateTime.Now
         My.Settings.Save()
     End Sub
@@ -179,9 +180,9 @@ Public Class StatsTracker
                     Dim jsonResponse = Await response.Content.ReadAsStringAsync()
                     Dim result = JsonSerializer.Deserialize(Of Dictionary(Of String, String))(jsonResponse)
                     If result.ContainsKey("status") AndAlso result("status") = "success" Then
-                        ' The count resets only after the server replies with status success. Any
-                        ' other outcome keeps the count, so it is added to the next send.
-                        ResetStats()
+                        ' The sent runs come off the count only after the server replies with status
+                        ' success. Any other outcome keeps the count, so it is added to the next send.
+                        ResetStats(CInt(statsData("execute_count")))
                         Return True
                     End If
                 End If

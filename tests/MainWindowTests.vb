@@ -159,6 +159,9 @@ Public Class MainWindowTests
         Assert.Equal(("joao.silva@tribunais.org.pt", "nova"), SecureCredentialsManager.GetCredentials())
         Assert.Equal({"um@tribunais.org.pt", "dois@tribunais.org.pt"}, rows)
         Assert.True(SecureCredentialsManager.GetAdditionalAccounts().All(Function(a) a.OpenInNewTab))
+        ' The main account saved again: the extra accounts stay readable.
+        SecureCredentialsManager.SaveCredentials("joao.silva@tribunais.org.pt", "outra")
+        Assert.Equal(2, SecureCredentialsManager.GetAdditionalAccounts().Count)
     End Sub
 
     <Fact>
@@ -351,6 +354,38 @@ Public Class MainWindowTests
         Assert.Equal(0, progress.First())
         Assert.Equal(100, progress.Last())
         Assert.True(progress.All(Function(p) p >= 0 AndAlso p <= 100))
+    End Sub
+
+    <Fact>
+    Public Sub Custas_ReloadedKeepsOneHandler_PasswordOnlyForTheCustasHost()
+        Setup("joao.silva@tribunais.org.pt", {}, "custas_url=https://custas.tribunais.org.pt/pedido")
+        OnUi(Async Function()
+                 Dim f = Await StartMain(1)
+                 ClickItem(f, "CustasButton")
+                 Dim received = GetType(WebView2).GetField("WebMessageReceivedEvent", BindingFlags.Instance Or BindingFlags.NonPublic)
+                 Assert.True(Await Until(Function() Tabs(f).TabCount = 2 AndAlso received.GetValue(View(f, 1)) IsNot Nothing))
+                 Dim reloaded = False
+                 AddHandler View(f, 1).NavigationCompleted, Sub() reloaded = True
+                 ClickItem(f, "RefreshButton")
+                 Assert.True(Await Until(Function() reloaded))
+                 Assert.Single(CType(received.GetValue(View(f, 1)), [Delegate]).GetInvocationList())
+                 Dim core = View(f, 1).CoreWebView2
+                 Dim auth = CType(GetType(CoreWebView2).GetField("BasicAuthenticationRequestedEvent", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(core), [Delegate])
+                 Dim own As New CoreWebView2BasicAuthenticationRequestedEventArgs With {.Uri = "https://custas.tribunais.org.pt/api/tabela"}
+                 Dim other As New CoreWebView2BasicAuthenticationRequestedEventArgs With {.Uri = "https://imagens.exemplo.com/logo.png"}
+                 auth.DynamicInvoke(core, own)
+                 auth.DynamicInvoke(core, other)
+                 Assert.Equal("segredo", own.Response.Password)
+                 Assert.Null(other.Response.Password)
+                 f.Dispose()
+             End Function)
+    End Sub
+
+    <Fact>
+    Public Sub PasswordPrompt_HidesTheTypedPassword()
+        Using prompt As New PasswordPromptForm("protegido.pdf")
+            Assert.NotEqual(ControlChars.NullChar, Find(Of TextBox)(prompt, "txtPassword").PasswordChar)
+        End Using
     End Sub
 
 End Class

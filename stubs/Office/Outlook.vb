@@ -14,15 +14,19 @@ Namespace Microsoft.Office.Interop.Outlook
         olMailItem = 0
     End Enum
 
+    ''' <summary>Holds Quit, as the interop's _Application does; Application inherits it.</summary>
+    Public Class _Application
+        Public Sub Quit()
+        End Sub
+    End Class
+
     Public Class Application
+        Inherits _Application
         Public ReadOnly Property Session As New [NameSpace]()
 
         Public Function CreateItem(ItemType As OlItemType) As Object
             Return New MailItem()
         End Function
-
-        Public Sub Quit()
-        End Sub
     End Class
 
     Public Class [NameSpace]

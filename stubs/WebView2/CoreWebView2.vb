@@ -148,6 +148,7 @@ Namespace Microsoft.Web.WebView2.Core
 
     Public Class CoreWebView2BasicAuthenticationRequestedEventArgs
         Inherits EventArgs
+        Public Property Uri As String
         Public ReadOnly Property Response As New CoreWebView2BasicAuthenticationResponse
     End Class
 

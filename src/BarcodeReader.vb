@@ -149,11 +149,12 @@ Public Class BarcodeReader
     End Function
 
     Private Shared Function RotateImage(bmp As Bitmap, angle As Single) As Bitmap
-        Dim rotated As New Bitmap(bmp.Width, bmp.Height)
+        Dim turned As Boolean = angle Mod 180 <> 0 ' 90 and 270 swap width and height
+        Dim rotated As New Bitmap(If(turned, bmp.Height, bmp.Width), If(turned, bmp.Width, bmp.Height))
         Using g As Graphics = Graphics.FromImage(rotated)
             ' VB "/" is floating-point division, so the pivot is the exact centre, e.g. 801 wide
             ' gives 400.5.
-            g.TranslateTransform(bmp.Width / 2, bmp.Height / 2)
+            g.TranslateTransform(rotated.Width / 2, rotated.Height / 2)
             g.RotateTransform(angle)
             g.TranslateTransform(-bmp.Width / 2, -bmp.Height / 2)
             g.DrawImage(bmp, 0, 0, bmp.Width, bmp.Height) ' pixel for pixel: Mono's new bitmaps have no resolution to copy

@@ -124,7 +124,7 @@ Public Class ProcessingForm
 
     ''' <summary>
     ''' In the click handler the awaits resume on the UI thread, so these calls normally run inline.
-    ''' Exceptions from the action are logged and never reach the caller.
+    ''' Exceptions from the action are logged and passed on to the caller.
     ''' </summary>
     Private Sub InvokeOnMainThread(action As VoidDelegate)
         Try
@@ -135,6 +135,7 @@ Public Class ProcessingForm
             End If
         Catch ex As Exception
             LogError($"Error in InvokeOnMainThread: {ex.Message}")
+            Throw
         End Try
     End Sub
 
@@ -146,6 +147,7 @@ Public Class ProcessingForm
             InvokeOnMainThread(Sub() Clipboard.SetText(text))
         Catch ex As Exception
             LogError($"Error in SetClipboardText: {ex.Message}")
+            Throw ' the number is not processed with the previous clipboard value
         End Try
     End Sub
 

@@ -247,7 +247,7 @@ Public Class frmDigitalizacao
         For Each attachment As MimeEntity In message.Attachments
             If TypeOf attachment Is MimePart Then
                 Dim part = CType(attachment, MimePart)
-                Dim fileName As String = part.FileName
+                Dim fileName As String = Path.GetFileName(If(part.FileName, String.Empty)) ' kept inside the temp folder
 
                 If IsImageOrPdfAttachment(fileName) Then
                     Dim filePath As String = Path.Combine(tempFolderPath, fileName)
@@ -400,6 +400,7 @@ Public Class frmDigitalizacao
             Next
         Catch ex As Exception
             LogError(ex.ToString())
+            Throw ' the folder button tells the user
         End Try
         UpdateLabelsCount()
         UpdateLblOKBarcodesCount()
@@ -657,7 +658,7 @@ Public Class frmDigitalizacao
                         Exit For
                     End If
                 ElseIf TypeOf cell Is DataGridViewTextBoxCell Then
-                    If String.IsNullOrEmpty(cell.Value?.ToString()) Then
+                    If String.IsNullOrEmpty(cell.Value?.ToString()) OrElse Not lstOKBarcodes.Items.Contains(cell.Value) Then
                         allProcessed = False
                         Exit For
                     End If
@@ -703,6 +704,7 @@ Public Class frmDigitalizacao
             If previewForm.ItemRemoved Then
                 lstFailed.Items.Remove(itemText)
             End If
+            previewForm.Dispose() ' a dialog is not disposed by closing
         End If
     End Sub
 
@@ -844,6 +846,7 @@ Public Class frmDigitalizacao
                         Await ConvertImageToPDFAsync(imageFilePath, pdfFilePath)
 
                         LogExecution($"Conversão concluída. PDF criado: {File.Exists(pdfFilePath)}")
+                        If Not File.Exists(pdfFilePath) Then Continue For
 
                         Dim scriptFilePath As String = String.Empty
                         Select Case scriptName

@@ -17,10 +17,11 @@ Friend Module FormTest
     End Sub
 
     ''' <summary>A timer on this thread that answers every message box (they run their own modal loop).</summary>
-    Function MessageBoxAnswerer() As Windows.Forms.Timer
+    Function MessageBoxAnswerer(Optional captions As List(Of String) = Nothing) As Windows.Forms.Timer
         Dim answerer As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler answerer.Tick, Sub()
                                       For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                          captions?.Add(box.Text)
                                           box.Close()
                                       Next
                                   End Sub
@@ -123,7 +124,8 @@ Public Class RegistoPdTests
     Private ReadOnly outputFolder As String = NewFolder("registo_pdf")
     Private ReadOnly imagesFolder As String = NewFolder("registo_imagens")
     Private form As frmDigitalizacao
-    Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer()
+    Private ReadOnly captions As New List(Of String)
+    Private ReadOnly answerer As Windows.Forms.Timer = MessageBoxAnswerer(captions)
 
     Public Sub New()
         UseOwnContext()
@@ -275,4 +277,38 @@ Public Class RegistoPdTests
     Private Shared Function FindAll(Of T As Control)(parent As Control) As IEnumerable(Of T)
         Return parent.Controls.OfType(Of T)().Concat(parent.Controls.Cast(Of Control)().SelectMany(Function(c) FindAll(Of T)(c)))
     End Function
+
+    ''' <summary>A declared name with folders or a whole path is saved by its file name in the temp folder.</summary>
+    <Fact> Sub EmailAttachmentNamedWithAPathStaysInTempFolder()
+        Dim elsewhere = Path.Combine(NewFolder("registo_fora"), "a.png")
+        Dim body As New BodyBuilder With {.TextBody = "Devolvidos"}
+        body.Attachments.Add("a.png", File.ReadAllBytes(BarcodeImage(imagesFolder, "a.png", "RE123456789PT"))).ContentDisposition.FileName = elsewhere
+        Dim message As New MimeMessage With {.Subject = "Devolvidos", .Body = body.ToMessageBody()}
+        Using eml As New MemoryStream()
+            message.WriteTo(eml)
+            form.DIGIProcessEmailContent(Encoding.UTF8.GetString(eml.ToArray()), exportFolder)
+        End Using
+        Assert.False(File.Exists(elsewhere))
+        Assert.Equal("RE123456789PT/", Rows("a.png"))
+    End Sub
+
+    ''' <summary>A PDF attachment that cannot be converted is not registered, and the run is not reported complete.</summary>
+    <Fact> Sub RegistarSkipsUnconvertedPdfAndDoesNotReportAllProcessed()
+        BarcodeImage(imagesFolder, "a.png", "RE123456789PT")
+        MakePdf(Path.Combine(imagesFolder, "aviso.pdf"), "Registo RE111222333PT")
+        Priv(form, "ProcessLocalNetworkFiles", Directory.GetFiles(imagesFolder).AsEnumerable())
+        Dim run = CType(Priv(form, "ProcessBarcodes", outputFolder, "registarpd"), Task)
+        Pump(Function() run.IsCompleted)
+        Assert.Equal({"a.png"}, Find(Of ListBox)(form, "lstOKBarcodes").Items.Cast(Of String)())
+        Assert.DoesNotContain("Processamento Completo", captions)
+    End Sub
+
+    ''' <summary>A folder file that cannot be copied reaches the folder button, which tells the user.</summary>
+    <Fact> Sub LockedFolderFileIsReported()
+        BarcodeImage(imagesFolder, "a.png", "RE123456789PT")
+        Using locked As New FileStream(BarcodeImage(imagesFolder, "b.png", "RR987654321PT"), FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            Dim ex = Assert.Throws(Of TargetInvocationException)(Sub() Priv(form, "ProcessLocalNetworkFiles", Directory.GetFiles(imagesFolder).AsEnumerable()))
+            Assert.IsAssignableFrom(Of IOException)(ex.InnerException)
+        End Using
+    End Sub
 End Class

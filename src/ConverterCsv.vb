@@ -57,8 +57,8 @@ Public Class ConverterCsv
                 End Using
             End Using
         Catch ex As Exception
-            ' Only the message is logged, and the caller gets no sign of failure.
             AppLogger.Error($"Error converting CSV to PDF: {ex.Message}", Nothing)
+            Throw
         End Try
     End Sub
 
@@ -89,10 +89,13 @@ Public Class ConverterCsv
                     For Each header In headers
                         ' Duplicate header names collapse into one key, so the row has fewer
                         ' columns than the file.
-                        row(header) = csvReader.GetField(header)
+                        ' A field missing from a short row is left empty.
+                        row(header) = If(csvReader.GetField(header), String.Empty)
                     Next
                     records.Add(row)
                 End While
+                ' A header line alone still gives the table its columns, over one empty row.
+                If records.Count = 0 Then records.Add(headers.Distinct().ToDictionary(Function(h) h, Function(h) String.Empty))
                 Return records
             End Using
         End Using

@@ -55,8 +55,8 @@ Public Class ConverterEmail
         ' path, but it is created before the Try, so a failure here leaves nothing to clean.
         Dim tempWordFile As String = IO.Path.GetTempFileName()
 
-        ' Every exception inside this block is logged and swallowed, including the missing-file
-        ' and missing-MIME cases. A caller can tell a failure only by the PDF not being there.
+        ' Every exception inside this block is logged and passed on to the caller, including the
+        ' missing-file and missing-MIME cases.
         Try
             wordApp = New Microsoft.Office.Interop.Word.Application()
             ' With the two 500 ms pauses below, each conversion spends at least 3 seconds in fixed
@@ -101,8 +101,10 @@ Public Class ConverterEmail
             )
         Catch comEx As COMException
             AppLogger.[Error]($"COM Error in ConvertEmailToPDF: {comEx.Message} (HRESULT: {comEx.HResult})")
+            Throw
         Catch ex As Exception
             AppLogger.[Error]($"Error in ConvertEmailToPDF: {ex.Message}")
+            Throw
         Finally
             ' Word is shut down before the temp file is deleted, because the open document keeps
             ' that file in use.
@@ -115,9 +117,9 @@ Public Class ConverterEmail
     Public Shared Sub AddHeaderToExistingPDF(inputPath As String, outputPath As String, headerInfo As HeaderInfo)
         AppLogger.Info($"AddHeaderToExistingPDF called. Input: {inputPath}, Output: {outputPath}")
         Try
-            ' The reader stays open while the writer fills outputPath, so the two paths must name
-            ' different files. Disposing pdfDoc first is what writes the finished output.
-            Using reader = New PdfReader(inputPath)
+            ' The input is read into memory first, so outputPath may name the same file.
+            ' Disposing pdfDoc first is what writes the finished output.
+            Using reader = New PdfReader(New MemoryStream(File.ReadAllBytes(inputPath)))
                 Using writer = New PdfWriter(outputPath)
                     Using pdfDoc = New PdfDocument(reader, writer)
                         AppLogger.Info($"PDF opened successfully. Number of pages: {pdfDoc.GetNumberOfPages()}")
@@ -126,11 +128,11 @@ Public Class ConverterEmail
                         AppLogger.Info($"Page size: {pageSize.GetWidth()}x{pageSize.GetHeight()}")
                         ' Create a new canvas for the header
                         Dim headerHeight As Single = 50 ' Adjusted header height
-                        ' Move existing content down
-                        Dim contentCanvas = New PdfCanvas(firstPage)
+                        ' Move existing content down: the transform goes before it, the restore after it
+                        Dim contentCanvas = New PdfCanvas(firstPage.NewContentStreamBefore(), firstPage.GetResources(), pdfDoc)
                         contentCanvas.SaveState()
                         contentCanvas.ConcatMatrix(1, 0, 0, 1, 0, -headerHeight)
-                        contentCanvas.RestoreState()
+                        Call New PdfCanvas(firstPage.NewContentStreamAfter(), firstPage.GetResources(), pdfDoc).RestoreState()
                         ' Add header content
                         Dim headerCanvas = New Canvas(New PdfCanvas(firstPage), New iText.Kernel.Geom.Rectangle(0, pageSize.GetHeight() - headerHeight, pageSize.GetWidth(), headerHeight))
                         ' The layout canvas covers a 50-point band at the top of the first page,
@@ -145,6 +147,7 @@ Public Class ConverterEmail
         Catch ex As Exception
             AppLogger.[Error]($"Error in AddHeaderToExistingPDF: {ex.Message}")
             AppLogger.Info(ex.StackTrace)
+            Throw
         End Try
     End Sub
     Private Shared Sub AddHeaderToCanvas(targetCanvas As Canvas, headerInfo As HeaderInfo, pageSize As iText.Kernel.Geom.Rectangle)
@@ -333,20 +336,18 @@ Public Class ConverterEmail
         ' FormatHeaderText counts on each line becoming its own paragraph.
         headerBuilder.Append(String.Join(vbCrLf, lines))
         cellRange.Text = headerBuilder.ToString()
-        FormatHeaderText(cellRange)
+        FormatHeaderText(cellRange, If(unitBuilder.Length > 0, 2, 1))
         ' Adjust cell padding
         headerTable.Cell(1, 1).TopPadding = 2
         headerTable.Cell(1, 1).BottomPadding = 2
         headerTable.Cell(1, 1).LeftPadding = 4
         headerTable.Cell(1, 1).RightPadding = 4
         headerTable.AutoFitBehavior(Microsoft.Office.Interop.Word.WdAutoFitBehavior.wdAutoFitFixed)
-        headerFooter.Range.ParagraphFormat.SpaceAfter = 0 ' Remove qualquer espaçamento extra após o último parágrafo
+        headerFooter.Range.Paragraphs(headerFooter.Range.Paragraphs.Count).SpaceAfter = 0 ' Remove qualquer espaçamento extra após o último parágrafo
     End Sub
-    Private Shared Sub FormatHeaderText(cellRange As Microsoft.Office.Interop.Word.Range)
-        ' Paragraphs 1 and 2 are taken to be the title and the unit line. When no unit part is
-        ' shown, the first detail line receives the bold centred style and the 22-point gap
-        ' instead.
-        For i As Integer = 1 To 2  ' Format only the first two paragraphs
+    Private Shared Sub FormatHeaderText(cellRange As Microsoft.Office.Interop.Word.Range, titleLines As Integer)
+        ' The first titleLines paragraphs are the title and, when shown, the unit line.
+        For i As Integer = 1 To titleLines  ' Format only the title paragraphs
             With cellRange.Paragraphs(i).Range.Font
                 .Name = "Tahoma"
                 .Size = 10
@@ -354,8 +355,8 @@ Public Class ConverterEmail
             End With
             cellRange.Paragraphs(i).Alignment = Microsoft.Office.Interop.Word.WdParagraphAlignment.wdAlignParagraphCenter
         Next
-        cellRange.Paragraphs(2).SpaceAfter = 22 ' Add extra space between the first two lines and the rest
-        For i As Integer = 3 To cellRange.Paragraphs.Count
+        cellRange.Paragraphs(titleLines).SpaceAfter = 22 ' Add extra space between the title lines and the rest
+        For i As Integer = titleLines + 1 To cellRange.Paragraphs.Count
             With cellRange.Paragraphs(i).Range.Font
                 .Name = "Tahoma"
                 .Size = 10

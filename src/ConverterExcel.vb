@@ -148,12 +148,15 @@ Public Class ConverterExcel
             worksheet.PageSetup.FitToPagesWide = 1
             worksheet.PageSetup.FitToPagesTall = False
 
-            ' These run after the header/footer step, so they are the final left, right, top and
-            ' bottom margins. 0.25 in is 18 points and 0.5 in is 36 points.
+            ' These run after the header/footer step, so they are the final left and right margins,
+            ' and without headers and footers the final top and bottom ones. 0.25 in is 18 points
+            ' and 0.5 in is 36 points.
             worksheet.PageSetup.LeftMargin = worksheet.Application.InchesToPoints(0.25)
             worksheet.PageSetup.RightMargin = worksheet.Application.InchesToPoints(0.25)
-            worksheet.PageSetup.TopMargin = worksheet.Application.InchesToPoints(0.5)
-            worksheet.PageSetup.BottomMargin = worksheet.Application.InchesToPoints(0.5)
+            If removeHeadersFooters Then
+                worksheet.PageSetup.TopMargin = worksheet.Application.InchesToPoints(0.5)
+                worksheet.PageSetup.BottomMargin = worksheet.Application.InchesToPoints(0.5)
+            End If
 
             ' Width and height are in points. For example, 600 wide by 400 tall gives landscape,
             ' and equal sizes give portrait.
@@ -181,6 +184,14 @@ Public Class ConverterExcel
             ' The last row is found from column A upward and the last column from row 1 leftward.
             lastRow = CType(worksheet.Cells(worksheet.Rows.Count, 1), Excel.Range).End(Excel.XlDirection.xlUp).Row
             lastColumn = CType(worksheet.Cells(1, worksheet.Columns.Count), Excel.Range).End(Excel.XlDirection.xlToLeft).Column
+
+            ' Each row up to that bound is scanned so that a longer row raises lastColumn.
+            For row As Long = 1 To lastRow
+                Dim columnInRow As Long = CType(worksheet.Cells(row, worksheet.Columns.Count), Excel.Range).End(Excel.XlDirection.xlToLeft).Column
+                If columnInRow > lastColumn Then
+                    lastColumn = columnInRow
+                End If
+            Next
 
             ' Each column up to that bound is scanned so that a longer column raises lastRow.
             For col As Long = 1 To lastColumn

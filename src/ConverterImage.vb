@@ -25,8 +25,9 @@ Public Class ConverterImage
 
             wordDoc.ExportAsFixedFormat(outputPath, Word.WdExportFormat.wdExportFormatPDF)
         Catch ex As Exception
-            ' Errors are logged, not rethrown.
+            ' Errors are logged and rethrown.
             AppLogger.Error($"Error converting image to PDF: {ex.Message}", Nothing)
+            Throw
         Finally
             If wordDoc IsNot Nothing Then
                 ' Closes the temporary document without saving.

@@ -29,9 +29,9 @@ Public Class ConverterPowerPoint
                                              MsoTriState.msoFalse)
 
         Catch ex As Exception
-            ' Logged, not rethrown, so callers cannot tell a failed conversion from a successful
-            ' one.
+            ' Logged and rethrown, so callers can tell a failed conversion from a successful one.
             AppLogger.Error($"Error converting PowerPoint to PDF: {ex.Message}", Nothing)
+            Throw
         Finally
             If presentation IsNot Nothing Then
                 presentation.Close()

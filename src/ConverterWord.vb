@@ -17,6 +17,7 @@ Public Class ConverterWord
             document.ExportAsFixedFormat(pdfPath, Word.WdExportFormat.wdExportFormatPDF)
         Catch ex As Exception
             AppLogger.Error($"Error converting Word to PDF: {ex.Message}", Nothing)
+            Throw
         Finally
             If document IsNot Nothing Then
                 ' False discards changes instead of saving them to the source file.

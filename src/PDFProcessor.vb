@@ -22,6 +22,8 @@ Public Class PDFProcessor
         While Not retrySuccess AndAlso currentRetry < maxRetries
             ' Only IOException is retried; any other exception leaves on the first attempt.
             Try
+                ' A retry starts again from the first page.
+                text.Clear()
                 ' Open the PDF document with IOException handling
                 Using pdfDoc As New PdfDocument(New PdfReader(pdfPath))
                     ' Get the total number of pages in the document

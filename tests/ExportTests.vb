@@ -403,4 +403,55 @@ Public Class ExportTests
         Assert.True(Find(Of CheckBox)(form, "chkSkipMergePDF").Checked, "Não unir reloaded")
         Assert.Equal(ticked, CBool(Find(Of DataGridView)(form, "dgvTipoPapel").Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Cells(0).Value))
     End Sub
+
+    ' ---- job 13: converters ------------------------------------------------------------------
+
+    Private Shared Function WordTop(pdf As String, word As String) As Double
+        Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
+            Return d.GetPage(1).GetWords().First(Function(w) w.Text = word).BoundingBox.Top
+        End Using
+    End Function
+
+    ''' <summary>Digitalização as the export window calls it (same PDF in and out): the page moves down
+    ''' under the header; an unreadable PDF is reported to the caller.</summary>
+    <Fact>
+    Public Sub Job13_DigitalizacaoHeader_MovesContentDownInPlace_UnreadablePdfThrows()
+        Dim pdf = MakePdf(Path.Combine(_export, "Digitalizado.pdf"), "Auto de noticia")
+        Dim top = WordTop(pdf, "Auto")
+        Dim header As New HeaderInfo With {.IsDigitalizacao = True, .HeaderText = "REG 5"}
+        ConverterEmail.ConvertEmailToPDF(pdf, pdf, header)
+        Assert.Contains("Referência: REG 5", PdfText(pdf))
+        Assert.Equal(top - 50, WordTop(pdf, "Auto"), 1)
+        File.WriteAllText(pdf, "%PDF-1.4 danificado")
+        Assert.ThrowsAny(Of Exception)(Sub() ConverterEmail.ConvertEmailToPDF(pdf, pdf, header))
+    End Sub
+
+    <Theory>
+    <InlineData("Nome;Valor;Obs", "Obs")>
+    <InlineData("Nome;Valor;Obs" & vbLf & "Custas;102", "102")>
+    Public Sub Job13_Csv_HeaderOnlyOrShortRowStillConverts(csv As String, expected As String)
+        File.WriteAllText(Path.Combine(_dir, "tabela.csv"), csv)
+        ConverterCsv.ConvertCsvToPdf(Path.Combine(_dir, "tabela.csv"), Path.Combine(_dir, "tabela.pdf"))
+        Assert.Contains(expected, PdfText(Path.Combine(_dir, "tabela.pdf")))
+    End Sub
+
+    ''' <summary>A sheet whose first row is shorter than the table, measured as an .xlsb is (the
+    ''' stand-in opens no .xlsb), kept with its headers and footers.</summary>
+    <Fact>
+    Public Sub Job13_Excel_XlsbWiderThanFirstRow_HeadersKeepTheirMargin()
+        Using wb As New ClosedXML.Excel.XLWorkbook()
+            Dim ws = wb.AddWorksheet("Folha")
+            ws.Cell(1, 1).Value = "Mapa"
+            ws.Cell(2, 1).InsertData({({"Nome", "Valor", "Data", "Obs"})})
+            wb.SaveAs(Path.Combine(_dir, "mapa.xlsx"))
+        End Using
+        Dim workbook = ConverterExcel.OpenWorkbook(ConverterExcel.CreateExcelApplication(), Path.Combine(_dir, "mapa.xlsx"))
+        ConverterExcel.ProcessAndExportWorkbook(workbook, Path.Combine(_dir, "mapa.pdf"), False, True)
+        workbook.Close(False)
+        Assert.Contains("Obs", PdfText(Path.Combine(_dir, "mapa.pdf")))
+        Using d = UglyToad.PdfPig.PdfDocument.Open(Path.Combine(_dir, "mapa.pdf"))
+            Dim page = d.GetPage(1)
+            Assert.True(page.GetWords().Max(Function(w) w.BoundingBox.Top) <= page.Height - 72, "data within the one-inch top margin")
+        End Using
+    End Sub
 End Class

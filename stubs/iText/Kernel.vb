@@ -64,11 +64,36 @@ Namespace iText.Kernel.Pdf
     Public Class PdfReader
         Implements IDisposable
         Friend ReadOnly Path As String
+        Private ReadOnly _scratch As Boolean
         Public Sub New(filename As String)
             Path = filename
         End Sub
-        Public Sub Close() Implements IDisposable.Dispose
+        ' The stream is kept in a scratch file, removed at Close.
+        Public Sub New(source As Stream)
+            Path = System.IO.Path.GetTempFileName()
+            _scratch = True
+            Using f = File.Create(Path)
+                source.CopyTo(f)
+            End Using
         End Sub
+        Public Sub Close() Implements IDisposable.Dispose
+            If _scratch Then File.Delete(Path)
+        End Sub
+    End Class
+
+    ''' <summary>One content stream of a page; operators are added at its end.</summary>
+    Public Class PdfStream
+        Private ReadOnly _content As PS.Advanced.PdfContent
+        Friend Sub New(content As PS.Advanced.PdfContent)
+            _content = content
+        End Sub
+        Friend Sub Write(operators As String)
+            Dim bytes = Text.Encoding.ASCII.GetBytes(operators & vbLf)
+            If _content.Stream Is Nothing Then _content.CreateStream(bytes) Else _content.Stream.Value = _content.Stream.Value.Concat(bytes).ToArray()
+        End Sub
+    End Class
+
+    Public Class PdfResources
     End Class
 
     Public Class PdfWriter
@@ -209,6 +234,16 @@ Namespace iText.Kernel.Pdf
             Return New Global.iText.Kernel.Geom.Rectangle(CSng(b.X1), CSng(b.Y1), CSng(b.Width), CSng(b.Height))
         End Function
 
+        Public Function NewContentStreamBefore() As PdfStream
+            Return New PdfStream(Page.Contents.PrependContent())
+        End Function
+        Public Function NewContentStreamAfter() As PdfStream
+            Return New PdfStream(Page.Contents.AppendContent())
+        End Function
+        Public Function GetResources() As PdfResources
+            Return New PdfResources()
+        End Function
+
         Public Function CopyTo(toDocument As PdfDocument) As PdfPage
             If Owner.OwnerRestricted Then Throw New Global.iText.Kernel.Exceptions.BadPasswordException("PdfReader is not opened with owner password")
             Return New PdfPage(toDocument, toDocument.Doc.Pages.Add(Page))
@@ -248,25 +283,31 @@ End Namespace
 Namespace iText.Kernel.Pdf.Canvas
     Public Class PdfCanvas
         Friend ReadOnly Page As Global.iText.Kernel.Pdf.PdfPage
+        Private _stream As Global.iText.Kernel.Pdf.PdfStream
         Public Sub New(page As Global.iText.Kernel.Pdf.PdfPage)
             Me.Page = page
         End Sub
+        Public Sub New(contentStream As Global.iText.Kernel.Pdf.PdfStream, resources As Global.iText.Kernel.Pdf.PdfResources, document As Global.iText.Kernel.Pdf.PdfDocument)
+            _stream = contentStream
+        End Sub
+
+        ' As in iText, a canvas made on a page writes after the content already there.
+        Private Function Write(operators As String) As PdfCanvas
+            If _stream Is Nothing Then _stream = Page.NewContentStreamAfter()
+            _stream.Write(operators)
+            Return Me
+        End Function
 
         Public Function SaveState() As PdfCanvas
-            Return Me
+            Return Write("q")
         End Function
 
         Public Function RestoreState() As PdfCanvas
-            Return Me
+            Return Write("Q")
         End Function
 
-        ' Transforms the content already on the page: it is wrapped in q / cm ... Q.
         Public Function ConcatMatrix(a As Double, b As Double, c As Double, d As Double, e As Double, f As Double) As PdfCanvas
-            Dim ci = Globalization.CultureInfo.InvariantCulture
-            Dim cm = String.Format(ci, "q {0} {1} {2} {3} {4} {5} cm" & vbLf, a, b, c, d, e, f)
-            Page.Page.Contents.PrependContent().CreateStream(Text.Encoding.ASCII.GetBytes(cm))
-            Page.Page.Contents.AppendContent().CreateStream(Text.Encoding.ASCII.GetBytes(vbLf & "Q" & vbLf))
-            Return Me
+            Return Write(String.Format(Globalization.CultureInfo.InvariantCulture, "{0} {1} {2} {3} {4} {5} cm", a, b, c, d, e, f))
         End Function
     End Class
 End Namespace

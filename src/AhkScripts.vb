@@ -1330,7 +1330,7 @@ Public Class AhkScripts
                 Using cts As New CancellationTokenSource(timeoutMs)
                     Try
                         Await Task.Run(Function()
-                                           process.WaitForExit()
+                                           If Not process.WaitForExit(timeoutMs) Then Throw New OperationCanceledException()
                                            Return True
                                        End Function, cts.Token)
                     Catch ex As OperationCanceledException

@@ -229,16 +229,17 @@ Public Class ExportEmailBetaForm
     ''' window closes.</summary>
     Private Shared Sub RunAfterClose(tabName As String, op As String)
         ' Background thread, so it never keeps the process alive. It waits 250 ms before the key
-        ' combination is sent, then 1000 ms before the upload script. An op other than "full" or
-        ' "distribuicao" only sends the key combination.
+        ' combination is sent, then 1000 ms before the upload script (given 30 s, as its own waits
+        ' can take about 22 s). An op other than "full" or "distribuicao" only sends the key
+        ' combination.
         Dim worker As New Thread(Sub()
                                      Try
                                          MainForm.Instance.SendControlShift9ToTabAfterDelay(tabName, 250)
                                          Thread.Sleep(1000)
                                          If op = "full" Then
-                                             AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdf, 5000).Wait()
+                                             AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdf, 30000).Wait()
                                          ElseIf op = "distribuicao" Then
-                                             AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdfD, 5000).Wait()
+                                             AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdfD, 30000).Wait()
                                          End If
                                      Catch ex As Exception
                                          AppLogger.Error("RunAfterClose failed", ex)
@@ -299,8 +300,10 @@ Public Class ExportEmailBetaForm
                 ' Clear existing work files
                 Dim workFolder = ExportPath
                 ' Everything in the work folder is removed so only the imported PDF and the dummy
-                ' .mht are merged. Files that cannot be deleted are logged and left in place.
+                ' .mht are merged. Files that cannot be deleted are logged and left in place. A PDF
+                ' picked from the work folder itself is kept.
                 For Each f As String In Directory.GetFiles(workFolder)
+                    If String.Equals(Path.GetFullPath(f), Path.GetFullPath(dialog.FileName), StringComparison.OrdinalIgnoreCase) Then Continue For
                     Try
                         File.Delete(f)
                     Catch ex As Exception
@@ -309,7 +312,7 @@ Public Class ExportEmailBetaForm
                 Next
 
                 Dim pdfPath = Path.Combine(workFolder, Path.GetFileName(dialog.FileName))
-                File.Copy(dialog.FileName, pdfPath, True)
+                If Not String.Equals(Path.GetFullPath(pdfPath), Path.GetFullPath(dialog.FileName), StringComparison.OrdinalIgnoreCase) Then File.Copy(dialog.FileName, pdfPath, True)
 
                 ' Dummy .mht so ProcessName never fails on an empty folder
                 File.WriteAllText(Path.Combine(workFolder, "001-email.mht"), "MIME-Version: 1.0")
@@ -804,18 +807,20 @@ Public Class ExportEmailBetaForm
             Await AhkScripts.ExecuteScriptAsync(script, 5000)
             Await Task.Delay(500)
 
-            ' The value is posted before the status wait. If that wait throws, this value is still
-            ' returned.
-            value = ReadClipboard()
-            PostJson(New With {.type = "setField", .field = fieldId, .value = value})
-
             Dim filePath As String = Path.Combine(InstallationManager.TempPath, statusFileName)
-            ' Polls every 100 ms until the script writes its status file. Deleting it afterwards
-            ' makes the next run wait for a fresh file instead of finding this one.
+            ' Polls every 100 ms, at most the script's 5000 ms, until the script writes its status
+            ' file. Deleting it afterwards makes the next run wait for a fresh file instead of
+            ' finding this one.
+            Dim deadline = Date.Now.AddMilliseconds(5000)
             Do Until File.Exists(filePath)
+                If Date.Now > deadline Then Throw New TimeoutException($"{statusFileName} was not written")
                 Await Task.Delay(100)
             Loop
             File.Delete(filePath)
+
+            ' The value is read only once the script has signalled, so a failed script returns "".
+            value = ReadClipboard()
+            PostJson(New With {.type = "setField", .field = fieldId, .value = value})
         Catch ex As Exception
             AppLogger.Error($"AutoTask ({statusFileName}): {ex.Message}", Nothing)
         End Try

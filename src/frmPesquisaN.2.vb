@@ -346,7 +346,9 @@ Partial Public Class frmPesquisaN
                     Return
                 End If
 
-                row.Cells(0).Value = Not CBool(row.Cells(0).Value)
+                ' The click has already toggled the check (and the dirty-state handler may have
+                ' committed it), so the value is taken as shown rather than toggled again.
+                row.Cells(0).Value = CBool(CType(row.Cells(0), DataGridViewCheckBoxCell).EditingCellFormattedValue)
                 AppLogger.Info($"Checkbox value changed to: {row.Cells(0).Value}")
 
                 UpdateComboBox()
@@ -578,11 +580,11 @@ Partial Public Class frmPesquisaN
                     File.Delete(filePath)
                 Next
             Else
-                ' User chose not to delete the files
-                Me.Close()
+                ' User chose not to delete the files; the window stays open.
             End If
         Catch ex As Exception
             LogError(ex.ToString)
+            MessageBox.Show($"Erro ao eliminar os ficheiros da pasta HabilusMail: {ex.Message}", "Erro", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -628,6 +630,9 @@ Partial Public Class frmPesquisaN
         Catch ex As UnauthorizedAccessException
             ' If access is denied to a folder, just add a placeholder to the tree
             parentNode.Nodes.Add("Access Denied")
+        Catch ex As Exception
+            ' An empty or missing folder leaves the root without files.
+            LogError(ex.ToString())
         End Try
 
     End Sub

@@ -165,10 +165,11 @@ Partial Public Class frmPesquisaN
 
     Private Async Sub Executefull()
         Try
-            ' Waits one second before running the upload script. Exceptions are logged, not
-            ' rethrown, because no caller can await an Async Sub.
+            ' Waits one second before running the upload script (given 30 s, as its own waits can
+            ' take about 22 s). Exceptions are logged, not rethrown, because no caller can await an
+            ' Async Sub.
             Await Task.Delay(1000)
-            Await AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdf, 5000)
+            Await AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdf, 30000)
         Catch ex As Exception
             LogError($"Error in Executefull: {ex.Message}")
         End Try

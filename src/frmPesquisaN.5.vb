@@ -108,21 +108,23 @@ Partial Public Class frmPesquisaN
             Await AhkScripts.ExecuteScriptAsync(script, 5000)
             ' Wait a moment for the script to update the status file
             Await Task.Delay(500)
-            ' Paste from clipboard into textbox
-            Dim clipboardText As String = Await GetClipboardTextAsync()
-            ' The textbox is a control, so it is set on the UI thread.
-            InvokeOnMainThread(Sub() targetTextBox.Text = clipboardText)
 
             ' The status file marks that the script finished. Deleting it afterwards makes the
             ' next run of the same script wait for a new one.
             Dim statusFilePath = Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "temp", statusFileName)
-            ' Wait until the script has written the status file.
+            ' Wait until the script has written the status file, at most the script's 5000 ms.
+            Dim deadline = Date.Now.AddMilliseconds(5000)
             Do While Not File.Exists(statusFilePath)
+                If Date.Now > deadline Then Throw New TimeoutException($"{statusFileName} was not written")
                 Await Task.Delay(100)
             Loop
 
             ' The script is finished; remove the status file.
             File.Delete(statusFilePath)
+            ' Paste from clipboard into textbox
+            Dim clipboardText As String = Await GetClipboardTextAsync()
+            ' The textbox is a control, so it is set on the UI thread.
+            InvokeOnMainThread(Sub() targetTextBox.Text = clipboardText)
 
         Catch ex As Exception
             ' Errors are logged and not rethrown, so Btnsync_Click goes on to the next field after

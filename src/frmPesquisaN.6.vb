@@ -46,8 +46,9 @@ Partial Public Class frmPesquisaN
                 ' Eliminar todos os ficheiros na pasta temporária
                 Dim filesTemp As String() = Directory.GetFiles(TempDir)
                 ' Only top-level files are removed, not subfolders. If a delete fails, the error
-                ' is only logged and the copy still goes ahead.
+                ' is only logged and the copy still goes ahead. A file picked from this folder is kept.
                 For Each fileTemp As String In filesTemp
+                    If String.Equals(Path.GetFullPath(fileTemp), Path.GetFullPath(selectedFilePath), StringComparison.OrdinalIgnoreCase) Then Continue For
                     File.Delete(fileTemp)
                 Next
                 AppLogger.Info("Todos os ficheiros na pasta temporária foram eliminados com sucesso.")
@@ -59,7 +60,7 @@ Partial Public Class frmPesquisaN
             targetFilePath = Path.Combine(TempDir, Path.GetFileName(selectedFilePath))
             Try
                 ' Overwrite is on because a file with the same name can survive a failed cleanup.
-                File.Copy(selectedFilePath, targetFilePath, True)
+                If Not String.Equals(Path.GetFullPath(targetFilePath), Path.GetFullPath(selectedFilePath), StringComparison.OrdinalIgnoreCase) Then File.Copy(selectedFilePath, targetFilePath, True)
                 AppLogger.Info($"Ficheiro copiado para: {targetFilePath}")
             Catch ex As Exception
                 AppLogger.Info($"Erro ao copiar ficheiro para a pasta temporária: {ex.Message}")
@@ -293,8 +294,8 @@ Partial Public Class frmPesquisaN
             ' Aguarde 1 segundo antes de executar o script
             Await Task.Delay(1000)
 
-            ' Execute script UploadPdfD.ahk only
-            Await AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdfD, 5000)
+            ' Execute script UploadPdfD.ahk only; its own waits can take about 22 s, so it gets 30 s.
+            Await AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdfD, 30000)
 
         Catch ex As Exception
             LogError($"Error in Executefull: {ex.Message}")

@@ -157,6 +157,7 @@ Partial Public Class frmPesquisaN
 
     Private Sub LoadConfiguration()
         configFile = New StreamReader(configFilePath)
+        Try
         While Not configFile.EndOfStream
             ' The line is split at every "=", and only the piece after the first one is read, so
             ' "strHeaderOutput=a=b" loads as "a". Keys not named in the Select Case are skipped.
@@ -217,9 +218,11 @@ Partial Public Class frmPesquisaN
                     chkUnidadeOrganicaCompleta.Checked = String.IsNullOrEmpty(line(1)) OrElse Boolean.Parse(line(1))
             End Select
         End While
-        ' Closing the reader releases the file, so the same path can be written later when the
-        ' configuration is saved.
+        Finally
+        ' Closing the reader releases the file, also when a value cannot be read, so the same
+        ' path can be written later when the configuration is saved.
         configFile.Close()
+        End Try
     End Sub
 
     ''' <summary>

@@ -72,7 +72,7 @@ Public Class ExportTests
         Return False
     End Function
 
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+    Friend Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
@@ -453,5 +453,41 @@ Public Class ExportTests
             Dim page = d.GetPage(1)
             Assert.True(page.GetWords().Max(Function(w) w.BoundingBox.Top) <= page.Height - 72, "data within the one-inch top margin")
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub Job15_Script_ThatDoesNotEndIsStoppedAtItsTimeout()
+        ' A script writing into a pipe that nobody reads blocks, as one waiting for a window does.
+        Dim fifo = Path.Combine(_dir, "pipe")
+        Process.Start("mkfifo", $"""{fifo}""").WaitForExit()
+        Dim run = AhkScripts.ExecuteScriptAsync($"FileAppend(""x"", ""{fifo}"")", 1000)
+        Pump(Function() run.IsCompleted, 20)
+        If Not run.IsCompleted Then File.ReadAllText(fifo) ' lets the script end
+        Assert.IsType(Of TimeoutException)(run.Exception?.InnerException)
+    End Sub
+
+    <Fact>
+    Public Sub Job15_Sync_AFieldWhoseScriptWritesNoStatusKeepsItsTextAndTheRestGoOn()
+        ' A folder in the status file's place: the script cannot write it.
+        Dim status = Directory.CreateDirectory(Path.Combine(InstallationManager.TempPath, "status_referencia.txt")).FullName
+        Try
+            Dim form = OpenForm(show:=True)
+            Dim tipo = CStr(Find(Of ComboBox)(form, "cboTipoPapel").SelectedItem)
+            Find(Of TextBox)(form, "txtnstrHeaderText").Text = "REG 1"
+            Find(Of TextBox)(form, "txtF7").Text = ""
+            Click(form, "btnsync")
+            Pump(Function() Find(Of Button)(form, "btnExecute").Enabled AndAlso Find(Of TextBox)(form, "txtF7").Text <> "", 40)
+            Assert.Equal(("REG 1", tipo), (Find(Of TextBox)(form, "txtnstrHeaderText").Text, Find(Of TextBox)(form, "txtF7").Text))
+        Finally
+            Directory.Delete(status)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Job16_ClearHabilusFolder_MissingFolderListsNoFiles()
+        Dim form = OpenForm(show:=True)
+        Find(Of TextBox)(form, "txtStrHeaderOutput").Text = Path.Combine(_dir, "nenhuma")
+        Click(form, "Button3")
+        Assert.Empty(Find(Of TreeView)(form, "FolderTreeView").Nodes(0).Nodes)
     End Sub
 End Class

@@ -30,19 +30,15 @@ Partial Public Class MainForm
     
                 ' The user name and password are taken once here. A basic-auth challenge from the
                 ' Custas site's own host then gets them, with the second item of the stored
-                ' credentials as the password; other hosts get the browser's own prompt. Each
-                ' navigation replaces the handler the view had.
+                ' credentials as the password; other hosts get the browser's own prompt.
                 Dim custasHost As String = New Uri(AppConfig.GetString("custas_url")).Host
-                Dim oldAuthHandler As EventHandler(Of CoreWebView2BasicAuthenticationRequestedEventArgs) = Nothing
-                If custasAuthHandlers.TryGetValue(webView.CoreWebView2, oldAuthHandler) Then RemoveHandler webView.CoreWebView2.BasicAuthenticationRequested, oldAuthHandler
-                custasAuthHandlers(webView.CoreWebView2) =
+                AddHandler webView.CoreWebView2.BasicAuthenticationRequested, _
                     Sub(s, authEvent)
                         If New Uri(authEvent.Uri).Host <> custasHost Then Return
                         ' Use the current Windows user and the retrieved secure password
                         authEvent.Response.UserName = currentWindowsUser
                         authEvent.Response.Password = mySecurePassword.Item2
                     End Sub
-                AddHandler webView.CoreWebView2.BasicAuthenticationRequested, custasAuthHandlers(webView.CoreWebView2)
 
                 webView.CoreWebView2.Settings.IsPasswordAutosaveEnabled = True
                 webView.CoreWebView2.Settings.AreDefaultScriptDialogsEnabled = True
@@ -149,8 +145,6 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    ' Each Custas view's basic-auth handler, replaced on every navigation.
-    Private ReadOnly custasAuthHandlers As New Dictionary(Of CoreWebView2, EventHandler(Of CoreWebView2BasicAuthenticationRequestedEventArgs))
     ' Set once the close has sent the final stats and cleaned up.
     Private _closeCleanedUp As Boolean
 

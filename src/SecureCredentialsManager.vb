@@ -55,7 +55,7 @@ Public Class SecureCredentialsManager
         ' Ensure entropy file exists
         If Not File.Exists(EntropyFile) Then
             AppLogger.Info("Entropy file not found. Cannot save additional accounts.")
-            Throw New InvalidOperationException("Guarde primeiro as credenciais da conta principal.")
+            Return
         End If
 
         Try
@@ -69,7 +69,6 @@ Public Class SecureCredentialsManager
             File.WriteAllBytes(AdditionalAccountsFile, encrypted)
         Catch ex As Exception
             AppLogger.Error($"Error saving additional accounts: {ex.Message}", Nothing)
-            Throw
         End Try
     End Sub
 

@@ -166,10 +166,10 @@ Public Class ExportTests
             Dim run = Task.Run(Sub() Call New EmailContentProcessor(form).ProcessEmailContent(MimeMessage.Load(eml), deep, eml))
             Assert.True(run.Wait(30000), "saving did not end")
         Next
-        Dim saved = Directory.GetFiles(deep, "*nnn*").OrderBy(Function(f) f.Length).ToArray()
+        Dim saved = Directory.GetFiles(deep, "*nnn*")
         Assert.Equal(2, saved.Length)
         Assert.All(saved, Sub(f) Assert.True(f.Length <= 255))
-        Assert.EndsWith("_1.txt", saved(1))
+        Assert.Single(saved, Function(f) f.EndsWith("_1.txt"))
     End Sub
 
     ' ---- job 13 ------------------------------------------------------------------------------

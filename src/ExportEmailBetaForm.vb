@@ -303,7 +303,7 @@ Public Class ExportEmailBetaForm
                 ' .mht are merged. Files that cannot be deleted are logged and left in place. A PDF
                 ' picked from the work folder itself is kept.
                 For Each f As String In Directory.GetFiles(workFolder)
-                    If String.Equals(Path.GetFullPath(f), Path.GetFullPath(dialog.FileName), StringComparison.OrdinalIgnoreCase) Then Continue For
+                    If FileNaming.IsSameFile(f, dialog.FileName) Then Continue For
                     Try
                         File.Delete(f)
                     Catch ex As Exception
@@ -312,7 +312,7 @@ Public Class ExportEmailBetaForm
                 Next
 
                 Dim pdfPath = Path.Combine(workFolder, Path.GetFileName(dialog.FileName))
-                If Not String.Equals(Path.GetFullPath(pdfPath), Path.GetFullPath(dialog.FileName), StringComparison.OrdinalIgnoreCase) Then File.Copy(dialog.FileName, pdfPath, True)
+                If Not FileNaming.IsSameFile(pdfPath, dialog.FileName) Then File.Copy(dialog.FileName, pdfPath, True)
 
                 ' Dummy .mht so ProcessName never fails on an empty folder
                 File.WriteAllText(Path.Combine(workFolder, "001-email.mht"), "MIME-Version: 1.0")

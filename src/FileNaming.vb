@@ -32,4 +32,11 @@ Public NotInheritable Class FileNaming
         End If
         Return path
     End Function
+
+    ''' <summary>
+    ''' Diz se dois caminhos nomeiam o mesmo ficheiro (caminhos completos, sem distinguir maiúsculas).
+    ''' </summary>
+    Public Shared Function IsSameFile(path1 As String, path2 As String) As Boolean
+        Return String.Equals(IO.Path.GetFullPath(path1), IO.Path.GetFullPath(path2), StringComparison.OrdinalIgnoreCase)
+    End Function
 End Class

@@ -48,7 +48,7 @@ Partial Public Class frmPesquisaN
                 ' Only top-level files are removed, not subfolders. If a delete fails, the error
                 ' is only logged and the copy still goes ahead. A file picked from this folder is kept.
                 For Each fileTemp As String In filesTemp
-                    If String.Equals(Path.GetFullPath(fileTemp), Path.GetFullPath(selectedFilePath), StringComparison.OrdinalIgnoreCase) Then Continue For
+                    If FileNaming.IsSameFile(fileTemp, selectedFilePath) Then Continue For
                     File.Delete(fileTemp)
                 Next
                 AppLogger.Info("Todos os ficheiros na pasta temporária foram eliminados com sucesso.")
@@ -60,7 +60,7 @@ Partial Public Class frmPesquisaN
             targetFilePath = Path.Combine(TempDir, Path.GetFileName(selectedFilePath))
             Try
                 ' Overwrite is on because a file with the same name can survive a failed cleanup.
-                If Not String.Equals(Path.GetFullPath(targetFilePath), Path.GetFullPath(selectedFilePath), StringComparison.OrdinalIgnoreCase) Then File.Copy(selectedFilePath, targetFilePath, True)
+                If Not FileNaming.IsSameFile(targetFilePath, selectedFilePath) Then File.Copy(selectedFilePath, targetFilePath, True)
                 AppLogger.Info($"Ficheiro copiado para: {targetFilePath}")
             Catch ex As Exception
                 AppLogger.Info($"Erro ao copiar ficheiro para a pasta temporária: {ex.Message}")

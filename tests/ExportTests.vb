@@ -58,10 +58,8 @@ Public Class ExportTests
             CType(f, PasswordPromptForm).Password = "segredo"
             f.DialogResult = DialogResult.OK
         ElseIf _pickFile IsNot Nothing AndAlso f.GetType().Name = "DialogForm" Then
-            ' Mono's file dialog: the editable combo takes the file name, then Open.
-            AllControls(f).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = _pickFile
+            PickInFileDialog(f, _pickFile)
             _pickFile = Nothing
-            AllControls(f).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
         ElseIf f.GetType().Name = "MessageBoxForm" Then
             ' Mono draws the message itself, so its text is read from the form's string fields.
             _messages.Add(f.Text & ": " & String.Join(" | ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
@@ -72,7 +70,13 @@ Public Class ExportTests
         Return False
     End Function
 
-    Friend Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+    ''' <summary>Mono's file dialog: the editable combo takes the file name, then Open.</summary>
+    Friend Shared Sub PickInFileDialog(dialog As Form, fileName As String)
+        AllControls(dialog).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+        AllControls(dialog).OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
+    End Sub
+
+    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 

@@ -346,9 +346,7 @@ Partial Public Class frmPesquisaN
                     Return
                 End If
 
-                ' The click has already toggled the check (and the dirty-state handler may have
-                ' committed it), so the value is taken as shown rather than toggled again.
-                row.Cells(0).Value = CBool(CType(row.Cells(0), DataGridViewCheckBoxCell).EditingCellFormattedValue)
+                row.Cells(0).Value = Not CBool(row.Cells(0).Value)
                 AppLogger.Info($"Checkbox value changed to: {row.Cells(0).Value}")
 
                 UpdateComboBox()

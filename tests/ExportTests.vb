@@ -3,7 +3,7 @@ Imports MimeKit
 Imports PdfSharp.Pdf.IO
 
 ''' <summary>
-''' Jobs 12-16: the export window (frmPesquisaN) and the pipeline behind it, driven through the
+''' The export window (frmPesquisaN) and the pipeline behind it, driven through the
 ''' program's own handlers. A message filter answers the dialogs the handlers open (message boxes
 ''' Yes/OK, the file dialog with the chosen file, the PDF password prompt) on their first message.
 ''' </summary>
@@ -113,10 +113,10 @@ Public Class ExportTests
         End Using
     End Function
 
-    ' ---- job 12 ------------------------------------------------------------------------------
+    ' ---- email processing ---------------------------------------------------------------------
 
     <Fact>
-    Public Sub Job12_EmailContent_SavesPartsUnpacksEmbeddedAndDetects()
+    Public Sub EmailContent_SavesPartsUnpacksEmbeddedAndDetects()
         Dim inner As New BodyBuilder With {.TextBody = "Mensagem reencaminhada sobre 77/23.1TELSB"}
         inner.Attachments.Add("nota.txt", System.Text.Encoding.UTF8.GetBytes("nota interna"))
         Dim outer As New BodyBuilder With {.HtmlBody = "<html><body><p>Processo n.º 123/24.5JAPRT</p></body></html>"}
@@ -138,7 +138,7 @@ Public Class ExportTests
 
     ''' <summary>Two attached emails, the first with its own attached email and a plain-text body.</summary>
     <Fact>
-    Public Sub Job12_EmbeddedEmails_EachSavedAndSearchedWithItsTextEncoded()
+    Public Sub EmbeddedEmails_EachSavedAndSearchedWithItsTextEncoded()
         Dim deepest As New BodyBuilder With {.TextBody = "Processo 11/22.3GBLSB"}
         Dim first As New BodyBuilder With {.TextBody = "Ver <anexo>" & vbCrLf & "linha"}
         first.Attachments.Add(New MessagePart With {.Message = Mail("fundo", deepest)})
@@ -159,7 +159,7 @@ Public Class ExportTests
 
     ''' <summary>An attachment whose path runs past 255 characters, saved twice into one folder.</summary>
     <Fact>
-    Public Sub Job12_LongPathSavedTwice_SecondGetsASuffixWithinTheLimit()
+    Public Sub LongPathSavedTwice_SecondGetsASuffixWithinTheLimit()
         Dim deep = Directory.CreateDirectory(Path.Combine(_export, New String("d"c, 60), New String("e"c, 60))).FullName
         Dim body As New BodyBuilder With {.TextBody = "Segue"}
         body.Attachments.Add(New String("n"c, 100) & ".txt", System.Text.Encoding.UTF8.GetBytes("nota"))
@@ -176,10 +176,10 @@ Public Class ExportTests
         Assert.Single(saved, Function(f) f.EndsWith("_1.txt"))
     End Sub
 
-    ' ---- job 13 ------------------------------------------------------------------------------
+    ' ---- export -------------------------------------------------------------------------------
 
     <Fact>
-    Public Sub Job13_Export_MergesEveryPartInOrderWithHeaderBookmarksAndMails()
+    Public Sub Export_MergesEveryPartInOrderWithHeaderBookmarksAndMails()
         Dim att = Directory.CreateDirectory(Path.Combine(_dir, "anexos")).FullName
         Using d = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Create(Path.Combine(att, "requerimento.docx"), DocumentFormat.OpenXml.WordprocessingDocumentType.Document)
             d.AddMainDocumentPart().Document = New DocumentFormat.OpenXml.Wordprocessing.Document(New DocumentFormat.OpenXml.Wordprocessing.Body(
@@ -237,7 +237,7 @@ Public Class ExportTests
     <Theory>
     <InlineData(False)>
     <InlineData(True)>
-    Public Sub Job13_MergeRules_ProtectedPdfThroughQpdf_NaoUnirCopiesInNameOrder(skipMerge As Boolean)
+    Public Sub MergeRules_ProtectedPdfThroughQpdf_NaoUnirCopiesInNameOrder(skipMerge As Boolean)
         MakePdf(Path.Combine(_export, "02-B.PDF"), "segunda")
         MakePdf(Path.Combine(_dir, "aberto.pdf"), "primeira")
         Process.Start("qpdf", $"--encrypt segredo dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "01-a.pdf")}""").WaitForExit()
@@ -262,7 +262,7 @@ Public Class ExportTests
     ''' beyond a pipe's buffer (many damaged inputs) still let the merge end.
     ''' </summary>
     <Fact>
-    Public Sub Job13_Qpdf_FailedDecryptionLeavesNoCopy_ManyWarningsStillMerge()
+    Public Sub Qpdf_FailedDecryptionLeavesNoCopy_ManyWarningsStillMerge()
         MakePdf(Path.Combine(_dir, "aberto.pdf"), "primeira")
         Process.Start("qpdf", $"--encrypt segredo dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "01-a.pdf")}""").WaitForExit()
         Process.Start("qpdf", $"--encrypt outra dono 256 -- ""{Path.Combine(_dir, "aberto.pdf")}"" ""{Path.Combine(_export, "02-b.pdf")}""").WaitForExit()
@@ -285,7 +285,7 @@ Public Class ExportTests
 
     ''' <summary>Audio in an archive goes to the output folder, as audio beside the email does.</summary>
     <Fact>
-    Public Sub Job13_AudioInAnArchive_ReachesTheOutputFolder()
+    Public Sub AudioInAnArchive_ReachesTheOutputFolder()
         MakePdf(Path.Combine(_export, "01-oficio.pdf"), "oficio")
         Using zip = System.IO.Compression.ZipFile.Open(Path.Combine(_export, "02-gravacao.zip"), System.IO.Compression.ZipArchiveMode.Create)
             Using w As New StreamWriter(zip.CreateEntry("audiencia.mp3").Open())
@@ -312,10 +312,10 @@ Public Class ExportTests
         Assert.False(frmPesquisaN.IsActive)
     End Sub
 
-    ' ---- job 14 ------------------------------------------------------------------------------
+    ' ---- local PDF ----------------------------------------------------------------------------
 
     <Fact>
-    Public Sub Job14_LocalPdf_CopiedDetectedStampedShown()
+    Public Sub LocalPdf_CopiedDetectedStampedShown()
         _pickFile = MakePdf(Path.Combine(_dir, "Digitalizado.pdf"), "Auto de noticia 55/24.0PBPRT com a referencia 911122233")
         ' Gravar first: the folders come back from config.txt with their trailing separator.
         Click(OpenForm(show:=True), "btnSave")
@@ -334,10 +334,10 @@ Public Class ExportTests
         Next
     End Sub
 
-    ' ---- job 15 ------------------------------------------------------------------------------
+    ' ---- sync ---------------------------------------------------------------------------------
 
     <Fact>
-    Public Sub Job15_Sync_ScriptsRunAndFieldsFillFromClipboardWithF7Alert()
+    Public Sub Sync_ScriptsRunAndFieldsFillFromClipboardWithF7Alert()
         Dim form = OpenForm(show:=True)
         ' Sincronizar F12: the NUIPC goes to the clipboard, the scripts run, F7 reads back and alerts.
         Find(Of TextBox)(form, "txtResultDetails").Text = "123/24.5JAPRT Arguido Preso"
@@ -355,10 +355,10 @@ Public Class ExportTests
         Assert.Empty(Directory.GetFiles(InstallationManager.TempPath, "status_*"))
     End Sub
 
-    ' ---- job 16 ------------------------------------------------------------------------------
+    ' ---- configuration ------------------------------------------------------------------------
 
     <Fact>
-    Public Sub Job16_Configuration_SavedAndReloaded()
+    Public Sub Configuration_SavedAndReloaded()
         File.WriteAllText(Path.Combine(_output, "antigo.pdf"), "x")
         Dim form = OpenForm(show:=True)
         Find(Of TextBox)(form, "txtStrHeaderUnidadeComarca").Text = "Comarca de Teste"
@@ -408,7 +408,7 @@ Public Class ExportTests
         Assert.Equal(ticked, CBool(Find(Of DataGridView)(form, "dgvTipoPapel").Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(1).Value) = "Ofício").Cells(0).Value))
     End Sub
 
-    ' ---- job 13: converters ------------------------------------------------------------------
+    ' ---- converters ---------------------------------------------------------------------------
 
     Private Shared Function WordTop(pdf As String, word As String) As Double
         Using d = UglyToad.PdfPig.PdfDocument.Open(pdf)
@@ -419,7 +419,7 @@ Public Class ExportTests
     ''' <summary>Digitalização as the export window calls it (same PDF in and out): the page moves down
     ''' under the header; an unreadable PDF is reported to the caller.</summary>
     <Fact>
-    Public Sub Job13_DigitalizacaoHeader_MovesContentDownInPlace_UnreadablePdfThrows()
+    Public Sub DigitalizacaoHeader_MovesContentDownInPlace_UnreadablePdfThrows()
         Dim pdf = MakePdf(Path.Combine(_export, "Digitalizado.pdf"), "Auto de noticia")
         Dim top = WordTop(pdf, "Auto")
         Dim header As New HeaderInfo With {.IsDigitalizacao = True, .HeaderText = "REG 5"}
@@ -433,7 +433,7 @@ Public Class ExportTests
     <Theory>
     <InlineData("Nome;Valor;Obs", "Obs")>
     <InlineData("Nome;Valor;Obs" & vbLf & "Custas;102", "102")>
-    Public Sub Job13_Csv_HeaderOnlyOrShortRowStillConverts(csv As String, expected As String)
+    Public Sub Csv_HeaderOnlyOrShortRowStillConverts(csv As String, expected As String)
         File.WriteAllText(Path.Combine(_dir, "tabela.csv"), csv)
         ConverterCsv.ConvertCsvToPdf(Path.Combine(_dir, "tabela.csv"), Path.Combine(_dir, "tabela.pdf"))
         Assert.Contains(expected, PdfText(Path.Combine(_dir, "tabela.pdf")))
@@ -442,7 +442,7 @@ Public Class ExportTests
     ''' <summary>A sheet whose first row is shorter than the table, measured as an .xlsb is (the
     ''' stand-in opens no .xlsb), kept with its headers and footers.</summary>
     <Fact>
-    Public Sub Job13_Excel_XlsbWiderThanFirstRow_HeadersKeepTheirMargin()
+    Public Sub Excel_XlsbWiderThanFirstRow_HeadersKeepTheirMargin()
         Using wb As New ClosedXML.Excel.XLWorkbook()
             Dim ws = wb.AddWorksheet("Folha")
             ws.Cell(1, 1).Value = "Mapa"
@@ -460,7 +460,7 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub Job15_Script_ThatDoesNotEndIsStoppedAtItsTimeout()
+    Public Sub Script_ThatDoesNotEndIsStoppedAtItsTimeout()
         ' A script writing into a pipe that nobody reads blocks, as one waiting for a window does.
         Dim fifo = Path.Combine(_dir, "pipe")
         Process.Start("mkfifo", $"""{fifo}""").WaitForExit()
@@ -471,7 +471,7 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub Job15_Sync_AFieldWhoseScriptWritesNoStatusKeepsItsTextAndTheRestGoOn()
+    Public Sub Sync_AFieldWhoseScriptWritesNoStatusKeepsItsTextAndTheRestGoOn()
         ' A folder in the status file's place: the script cannot write it.
         Dim status = Directory.CreateDirectory(Path.Combine(InstallationManager.TempPath, "status_referencia.txt")).FullName
         Try
@@ -488,7 +488,7 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub Job16_ClearHabilusFolder_MissingFolderListsNoFiles()
+    Public Sub ClearHabilusFolder_MissingFolderListsNoFiles()
         Dim form = OpenForm(show:=True)
         Find(Of TextBox)(form, "txtStrHeaderOutput").Text = Path.Combine(_dir, "nenhuma")
         Click(form, "Button3")

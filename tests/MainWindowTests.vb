@@ -3,7 +3,7 @@ Imports System.Threading
 Imports Microsoft.Web.WebView2.Core
 Imports Microsoft.Web.WebView2.WinForms
 
-' Main window jobs 1-7, 10 and 11, driven through the window's own controls under xvfb.
+' The main window, driven through the window's own controls under xvfb.
 Public Class MainWindowTests
     Private Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "mainwin-tests")
     ' Dialog handlers by form type; message boxes are closed and their captions kept.
@@ -108,7 +108,7 @@ Public Class MainWindowTests
 #End Region
 
     <Fact>
-    Public Sub Job1_FirstRunAsksForTheAccountThenOpensMainAndExtraTabs()
+    Public Sub FirstRunAsksForTheAccountThenOpensMainAndExtraTabs()
         Setup(Nothing, Nothing)
         Dim settings As Form = Nothing
         dialogs(GetType(SettingsForm)) =
@@ -134,7 +134,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job2_SettingsSavesAccountsThatAreReadBack()
+    Public Sub SettingsSavesAccountsThatAreReadBack()
         Setup("joao.silva@tribunais.org.pt", {"um@tribunais.org.pt"})
         Dim rows As New List(Of String)
         dialogs(GetType(SettingsForm)) =
@@ -165,7 +165,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job3_FecharCleansUpAndCloses()
+    Public Sub FecharCleansUpAndCloses()
         Setup("joao.silva@tribunais.org.pt", {"um@tribunais.org.pt"})
         OnUi(Async Function()
                  Dim f = Await StartMain(2)
@@ -180,7 +180,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job4_CloseAndRefreshTab_NamesStayWithTheirTabs()
+    Public Sub CloseAndRefreshTab_NamesStayWithTheirTabs()
         Setup("joao.silva@tribunais.org.pt", {"um@tribunais.org.pt", "dois@tribunais.org.pt"})
         OnUi(Async Function()
                  Dim f = Await StartMain(3)
@@ -207,7 +207,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job5_UnreadCountInTitle_TabStillFoundByName()
+    Public Sub UnreadCountInTitle_TabStillFoundByName()
         Setup("joao.silva@tribunais.org.pt", {"seccao@tribunais.org.pt"})
         OnUi(Async Function()
                  Dim f = Await StartMain(2)
@@ -261,7 +261,7 @@ Public Class MainWindowTests
         "Remete-se o auto do NUIPC 1234/24.5PBLSB." & vbCrLf
 
     <Fact>
-    Public Sub Job6_ExportarEmail_OpensExportFormWithTheNuipc()
+    Public Sub ExportarEmail_OpensExportFormWithTheNuipc()
         Dim eml = Fixture("mensagem.eml", Email)
         Setup("joao.silva@tribunais.org.pt", {}, $"outlook_url={New Uri(eml).AbsoluteUri}")
         OnUi(Async Function()
@@ -282,7 +282,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job7_ExportarBeta_OpensBetaFormWithTheDetection()
+    Public Sub ExportarBeta_OpensBetaFormWithTheDetection()
         Dim eml = Fixture("beta.eml", Email)
         Setup("joao.silva@tribunais.org.pt", {})
         OnUi(Async Function()
@@ -300,7 +300,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job10_Custas_TableFromThePageExportedToPdf()
+    Public Sub Custas_TableFromThePageExportedToPdf()
         Dim page = Fixture("custas.html", "<html><body>Custas</body></html>")
         Dim pdfFolder = Path.Combine(Work, "custas")
         If Directory.Exists(pdfFolder) Then Directory.Delete(pdfFolder, True)
@@ -330,7 +330,7 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub Job11_UpdateFoundDownloadedAndStarted()
+    Public Sub UpdateFoundDownloadedAndStarted()
         ' The package: a small managed program of Mono's that exits quietly; Mono starts it as Windows would.
         Dim package = Path.Combine(Path.GetDirectoryName(GetType(Object).Assembly.Location), "mono-shlib-cop.exe")
         File.Copy(package, Path.Combine(Work, "Instalar.exe"), True)

@@ -1,6 +1,6 @@
 Imports System.Text
 
-''' <summary>Processar Papeis Avulsos (issue 11, jobs 18a-18c) through ProcessingForm's own code.</summary>
+''' <summary>Processar Papeis Avulsos through ProcessingForm's own code.</summary>
 Public Class ProcessingFormTests
     Implements IDisposable
 
@@ -31,7 +31,7 @@ Public Class ProcessingFormTests
         Return Table(name).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray()
     End Function
 
-    <Fact> Sub J18a_TxtAndPdfListsFillTheInputGrid()
+    <Fact> Sub TxtAndPdfListsFillTheInputGrid()
         Dim txt = Path.Combine(inputFolder, "lista.txt")
         File.WriteAllText(txt, "123/24.5PBLSB" & vbCrLf & vbCrLf & "  45/23.0T9LSB  " & vbCrLf & "7/22.1JAFAR" & vbCrLf, Encoding.GetEncoding(1252))
         Priv(form, "ImportTextFile", txt)
@@ -43,7 +43,7 @@ Public Class ProcessingFormTests
         Assert.Same(Table("dtInput"), Find(Of DataGridView)(form, "DataGridView1").DataSource)
     End Sub
 
-    <Fact> Sub J18b_EachNuipcLandsByWhatAhkResultHolds()
+    <Fact> Sub EachNuipcLandsByWhatAhkResultHolds()
         For Each nuipc In {"123/24.5PBLSB", "45/23.0T9LSB"}
             Table("dtInput").Rows.Add(nuipc)
         Next
@@ -73,7 +73,7 @@ Public Class ProcessingFormTests
         Assert.Equal("||", File.ReadAllText(resultPath))
     End Sub
 
-    <Fact> Sub J18c_ExportsNotFoundTxtAndFoundXlsx()
+    <Fact> Sub ExportsNotFoundTxtAndFoundXlsx()
         Table("dtNotFound").Rows.Add("45/23.0T9LSB")
         Table("dtFound").Rows.Add("123/24.5PBLSB", "02/01/2024", "Dra. Ana Sousa", "1.ª Secção")
         Find(Of Button)(form, "btnExportNotFound").PerformClick()

@@ -116,7 +116,7 @@ Friend Module FormTest
     End Function
 End Module
 
-''' <summary>Registo PD (issue 10, jobs 17a-17f) through frmDigitalizacao's own code.</summary>
+''' <summary>Registo PD through frmDigitalizacao's own code.</summary>
 Public Class RegistoPdTests
     Implements IDisposable
 
@@ -169,7 +169,7 @@ Public Class RegistoPdTests
         Priv(form, "ProcessLocalNetworkFiles", Directory.GetFiles(imagesFolder).AsEnumerable())
     End Sub
 
-    <Fact> Sub J17a_RegistoPdOpensOneWindowWithGridsAndVersion()
+    <Fact> Sub RegistoPdOpensOneWindowWithGridsAndVersion()
         frmDigitalizacao.ShowForm()
         Assert.Same(form, frmDigitalizacao.Instance)
         Assert.True(form.Visible AndAlso frmDigitalizacao.IsActive)
@@ -179,7 +179,7 @@ Public Class RegistoPdTests
         Assert.Equal("Anexos: 0", Find(Of Label)(form, "lblAttachmentsCount").Text)
     End Sub
 
-    <Fact> Sub J17b_FolderImagesAreCopiedAndTheirCodesRead()
+    <Fact> Sub FolderImagesAreCopiedAndTheirCodesRead()
         LoadFolder()
         Assert.Equal({"a.png", "b.jpg", "c.png"}, Rows.Keys.OrderBy(Function(k) k))
         Assert.Equal("RE123456789PT/", Rows("a.png"))
@@ -189,7 +189,7 @@ Public Class RegistoPdTests
         Assert.Equal("Não Detectados: 1", Find(Of Label)(form, "lblFailedCount").Text)
     End Sub
 
-    <Fact> Sub J17c_DownloadedEmailImageAndPdfAttachmentsAreListed()
+    <Fact> Sub DownloadedEmailImageAndPdfAttachmentsAreListed()
         Dim body As New BodyBuilder With {.TextBody = "Devolvidos"}
         body.Attachments.Add("a.png", File.ReadAllBytes(BarcodeImage(imagesFolder, "a.png", "RE123456789PT")))
         body.Attachments.Add("aviso.pdf", File.ReadAllBytes(MakePdf(Path.Combine(imagesFolder, "aviso.pdf"), "Registo RE111222333PT")))
@@ -206,7 +206,7 @@ Public Class RegistoPdTests
         Assert.Equal("RE111222333PT/", Rows("aviso.pdf"))
     End Sub
 
-    <Fact> Sub J17d_FailedItemFixedByHandInImagePreviewForm()
+    <Fact> Sub FailedItemFixedByHandInImagePreviewForm()
         LoadFolder()
         Dim lst = Find(Of ListBox)(form, "lstFailed")
         lst.SelectedItem = "c.png"
@@ -228,7 +228,7 @@ Public Class RegistoPdTests
         Assert.Empty(Failed)
     End Sub
 
-    <Fact> Sub J17e_EachRowBecomesBarcodePdf()
+    <Fact> Sub EachRowBecomesBarcodePdf()
         LoadFolder(withBlank:=False)
         Find(Of Button)(form, "buttonSaveAsPDF").PerformClick()
         For Each code In {"RE123456789PT", "RR987654321PT"}
@@ -236,7 +236,7 @@ Public Class RegistoPdTests
         Next
     End Sub
 
-    <Fact> Sub J17f_RegistarMovesUsedCodesAndRegistersTheRest()
+    <Fact> Sub RegistarMovesUsedCodesAndRegistersTheRest()
         LoadFolder(withBlank:=False)
         ' RE123456789PT is already used in the court's program: checkpd finds its registo there.
         File.WriteAllText(Path.Combine(InstallationManager.TempPath, "RE123456789PT.txt"), "12345/2024")

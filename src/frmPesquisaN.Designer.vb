@@ -1,3 +1,5 @@
+Imports Microsoft.Web.WebView2.WinForms
+
 Partial Class frmPesquisaN
 #Disable Warning IDE0053 ' Usar o corpo da expressão para o método
     Inherits System.Windows.Forms.Form
@@ -2126,5 +2128,118 @@ Partial Class frmPesquisaN
         Me.PerformLayout()
 
     End Sub
+
+    Friend WithEvents Label1 As Label
+    Friend WithEvents rdoDontPrint As RadioButton
+    Friend WithEvents rdoPrint As RadioButton
+    Friend WithEvents Label2 As Label
+    Friend WithEvents txtnstrHeaderText As TextBox
+    Friend WithEvents txtResultDetails As TextBox
+    Friend WithEvents btnPasteFromClipboard As Button
+    Friend WithEvents btnPasteFromClipboard1 As Button
+    Friend WithEvents lstResults As ListBox
+    Friend WithEvents Button4 As Button
+    Friend WithEvents btnExecute As Button
+    Friend WithEvents TabControl1 As TabControl
+    Friend WithEvents TabPage1 As TabPage
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents creditos As Label
+    Friend WithEvents btnSave As Button
+    Friend WithEvents txtStrHeaderUnidadeNucleo As TextBox
+    Friend WithEvents txtStrHeaderUnidadeseccao As TextBox
+    Friend WithEvents txtStrHeaderUnidadeComarca As TextBox
+    Friend WithEvents lblStrHeaderUnidadeseccao As Label
+    Friend WithEvents lblStrHeaderUnidadeNucleo As Label
+    Friend WithEvents lblStrHeaderUnidadeComarca As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents txtStrHeaderLog As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txtStrHeaderExport As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txtStrHeaderQpdf As TextBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents Tab2 As TabControl
+    Friend WithEvents TabPage3 As TabPage
+    Friend WithEvents TabPage4 As TabPage
+    Friend WithEvents txtStrHeaderOutput As TextBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents btnCopyResultDetails As Button
+    Friend WithEvents btnsync As Button
+    Friend WithEvents btnCopyResultDetails1 As Button
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents lstResultsRef As ListBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents txtResultDetailsRef As TextBox
+    Friend WithEvents Label17 As Label
+    Friend WithEvents btnCopyResultDetailsf4 As Button
+    Friend WithEvents chkEnableHeader As CheckBox
+    Friend WithEvents chkSkipMergePDF As CheckBox
+    Friend WithEvents chkUnidadeOrganicaCompleta As CheckBox
+    Friend WithEvents chkDisplayReferencia As CheckBox
+    Friend WithEvents chkDisplayNuipcText As CheckBox
+    Friend WithEvents chkDisplayDataRegisto As CheckBox
+    Friend WithEvents chkDisplayUserName As CheckBox
+    Friend WithEvents chkDisplayUnidadeseccao As CheckBox
+    Friend WithEvents chkDisplayUnidadeNucleo As CheckBox
+    Friend WithEvents chkDisplayUnidadeComarca As CheckBox
+    Friend WithEvents TabPage8 As TabPage
+    Friend WithEvents rdoEmail As RadioButton
+    Friend WithEvents Label13 As Label
+    Friend WithEvents FolderTreeView As TreeView
+    Friend WithEvents Button3 As Button
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents btnExecutefull As Button
+    Friend WithEvents rdoEmail1 As RadioButton
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Label19 As Label
+    Friend WithEvents txtstrGroupEmail As TextBox
+    Friend WithEvents txtApresentante As TextBox
+    Friend WithEvents txtAreaProcessual As TextBox
+    Friend WithEvents txtUnidadeOrganica As TextBox
+    Friend WithEvents txtMagistrado As TextBox
+    Friend WithEvents txtObservacoes As TextBox
+    Friend WithEvents chktxtMagistrado As CheckBox
+    Friend WithEvents chktxtObservacoes As CheckBox
+    Friend WithEvents chktxtApresentante As CheckBox
+    Friend WithEvents chktxtAreaProcessual As CheckBox
+    Friend WithEvents chktxtUnidadeOrganica As CheckBox
+    Friend WithEvents Label25 As Label
+    Friend WithEvents Label24 As Label
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Label22 As Label
+    Friend WithEvents Label21 As Label
+    Friend WithEvents Label20 As Label
+    Friend WithEvents Label26 As Label
+    Friend WithEvents txtResultDetails1 As TextBox
+    Friend WithEvents rdoDigitalizacao As RadioButton
+    Friend WithEvents btnLocalFolder As Button
+    Friend WithEvents TabPage6 As TabPage
+    Friend WithEvents WebView2_1 As WebView2
+    Friend WithEvents TabPage7 As TabPage
+    Private WithEvents lstDigiConfig As ListBox
+    Private WithEvents txtDigiInput As TextBox
+    Private WithEvents btnDigiAdd As Button
+    Private WithEvents btnDigiDelete As Button
+    Public WithEvents cboDigiType As ComboBox
+    Friend WithEvents Label6 As Label
+    Friend WithEvents dgvTipoPapel As DataGridView
+    Friend WithEvents cboTipoPapel As ComboBox
+    Friend WithEvents Selected As DataGridViewCheckBoxColumn
+    Friend WithEvents TipoPapel As DataGridViewTextBoxColumn
+    Friend WithEvents Label9 As Label
+    Friend WithEvents Label3 As Label
+    Friend WithEvents txtF7 As TextBox
+    Friend WithEvents btnExecuteD As Button
+    Friend WithEvents TableLayoutPanel1 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel2 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel3 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel4 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel5 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel7 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel6 As TableLayoutPanel
+    Friend WithEvents TableLayoutPanel8 As TableLayoutPanel
 End Class
 #Enable Warning IDE0053 ' Usar o corpo da expressão para o método

@@ -25,8 +25,8 @@ Partial Public Class MainForm
                 ' The current username is your logged-in user (adjust the format if necessary):
                 Dim currentWindowsUser As String = String.Format("justica\{0}", System.Environment.UserName)
 
-                ' Retrieve the secure password from Windows credentials
-                Dim mySecurePassword = SecureCredentialsManager.GetCredentials()
+                ' Retrieve the stored credentials
+                Dim credentials = SecureCredentialsManager.GetCredentials()
     
                 ' The user name and password are taken once here. A basic-auth challenge from the
                 ' Custas site's own host then gets them, with the second item of the stored
@@ -37,7 +37,7 @@ Partial Public Class MainForm
                         If New Uri(authEvent.Uri).Host <> custasHost Then Return
                         ' Use the current Windows user and the retrieved secure password
                         authEvent.Response.UserName = currentWindowsUser
-                        authEvent.Response.Password = mySecurePassword.Item2
+                        authEvent.Response.Password = credentials.Item2
                     End Sub
 
                 webView.CoreWebView2.Settings.IsPasswordAutosaveEnabled = True
@@ -149,7 +149,6 @@ Partial Public Class MainForm
     Private _closeCleanedUp As Boolean
 
     Protected Overrides Async Sub OnFormClosing(e As FormClosingEventArgs)
-        ' Add this check before showing the confirmation dialog
         If e.CloseReason = CloseReason.WindowsShutDown OrElse _closeCleanedUp Then
             ' On Windows shutdown no stats are sent and no cleanup runs, so shutdown is not held
             ' up. The close that Application.Exit raises after cleanup goes straight on.
@@ -224,7 +223,7 @@ Partial Public Class MainForm
     Private Sub UpdateProgressBar(progress As Integer)
         ' The status form is looked up by the name Form2 among open forms. If it is not open or
         ' has no progressBar1, the call does nothing.
-        Dim statusForm As Form = DirectCast(Application.OpenForms.Item("Form2"), Form)
+        Dim statusForm As Form = Application.OpenForms.Item("Form2")
         If statusForm IsNot Nothing Then
             Dim statusProgressBar As ProgressBar = DirectCast(statusForm.Controls("progressBar1"), ProgressBar)
             If statusProgressBar Is Nothing Then Exit Sub
@@ -288,7 +287,7 @@ Partial Public Class MainForm
                 Invoke(Sub() MessageBox.Show($"Download completed: {filePath}", "Download Complete", MessageBoxButtons.OK, MessageBoxIcon.Information))
             End If
         Catch ex As Exception
-            AppLogger.Error($"Error in ProcessCompletedDownload: {ex.Message}")
+            AppLogger.Error($"Error in FileDownloadCompleted: {ex.Message}")
             Invoke(Sub() MessageBox.Show($"Error processing download: {ex.Message}{Environment.NewLine}File path: {filePath}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error))
         End Try
     End Sub
@@ -296,8 +295,8 @@ Partial Public Class MainForm
     ''' <summary>
     ''' The name match ignores case and the unread count in the title, and only the first matching tab is used.
     ''' </summary>
-    Private Sub TabButton_CLick(name As String)
-        ' Loop through the TabPages in the DocumentsTabControl
+    Private Sub SelectTabAndSendControlShift9(name As String)
+        ' Loop through the TabPages in the TabControl
         Dim tabFound As Boolean = False
         For Each page As TabPage In TabControl.TabPages
             ' Check if the TabPage's text matches the given name
@@ -338,7 +337,7 @@ Partial Public Class MainForm
                     ' Small delay to ensure focus is applied
                     Threading.Thread.Sleep(50)
 
-                    ' Try to use SendKeys (simple Windows API fallback)
+                    ' Send the shortcut with SendKeys
                     SendKeys.SendWait("^+9")
                     AppLogger.Info("Sent Control+Shift+9 key combination")
                 Else
@@ -379,7 +378,7 @@ Partial Public Class MainForm
                 Invoke(Sub() MessageBox.Show($"Download completed: {filePath}", "Download Complete", MessageBoxButtons.OK, MessageBoxIcon.Information))
             End If
         Catch ex As Exception
-            AppLogger.Error($"Error in DIGIProcessCompletedDownload: {ex.Message}")
+            AppLogger.Error($"Error in DIGIFileDownloadCompleted: {ex.Message}")
             Invoke(Sub() MessageBox.Show($"Error processing download: {ex.Message}{Environment.NewLine}File path: {filePath}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error))
         End Try
     End Sub

@@ -43,7 +43,7 @@ Partial Public Class MainForm
 
         progressForm.Close()
         If result Then
-            ' Application will exit from the updater script
+            ' The downloaded package installs the update; the program closes
             Application.Exit()
             ' Application.Exit does not stop execution here, so the method still returns True to
             ' its caller.

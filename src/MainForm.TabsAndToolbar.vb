@@ -238,7 +238,7 @@ Partial Public Class MainForm
     ''' <summary>Called off the UI thread: waits, then goes to the tab on the UI thread.</summary>
     Public Sub SendControlShift9ToTabAfterDelay(tabName As String, delayMs As Integer)
         Threading.Thread.Sleep(delayMs)
-        Invoke(Sub() TabButton_CLick(tabName))
+        Invoke(Sub() SelectTabAndSendControlShift9(tabName))
     End Sub
 
     Private Function ForceWindowToForeground() As Boolean

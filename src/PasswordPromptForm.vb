@@ -1,5 +1,5 @@
 Public Class PasswordPromptForm
-    Private _fileName As String
+    Private _filePath As String
 
     Public Property Password As String
         Get
@@ -10,10 +10,10 @@ Public Class PasswordPromptForm
         End Set
     End Property
 
-    Public Sub New(fileName As String)
+    Public Sub New(filePath As String)
         InitializeComponent()
-        Me._fileName = fileName
-        ' Only the name part is shown; the full path is kept in _fileName.
-        lblFileName.Text = System.IO.Path.GetFileName(fileName)
+        Me._filePath = filePath
+        ' Only the name part is shown; the full path is kept in _filePath.
+        lblFileName.Text = System.IO.Path.GetFileName(filePath)
     End Sub
 End Class

@@ -51,7 +51,7 @@ Public Class SettingsForm
         accounts = SecureCredentialsManager.GetAdditionalAccounts()
         ' This builds a separate copy of each account's email and flag at load time. Save compares
         ' against it, so edits to the working list must not reach it.
-        originalAccounts = accounts.Select(Function(newAcc) New AdditionalAccount(newAcc.Email, newAcc.OpenInNewTab)).ToList()
+        originalAccounts = accounts.Select(Function(acc) New AdditionalAccount(acc.Email, acc.OpenInNewTab)).ToList()
         RefreshDataGridView()
     End Sub
 
@@ -151,13 +151,13 @@ Public Class SettingsForm
             ' Only accounts that were already in the list at load with the flag off and are now
             ' flagged count as newly opened; accounts added in this session are not picked. This
             ' is computed before saving, against the load-time snapshot.
-            Dim newAccounts = accounts.Where(Function(newAcc) newAcc.OpenInNewTab AndAlso originalAccounts.Any(Function(oldAcc) oldAcc.Email = newAcc.Email AndAlso Not oldAcc.OpenInNewTab)).ToList()
+            Dim accountsToOpen = accounts.Where(Function(newAcc) newAcc.OpenInNewTab AndAlso originalAccounts.Any(Function(oldAcc) oldAcc.Email = newAcc.Email AndAlso Not oldAcc.OpenInNewTab)).ToList()
             SecureCredentialsManager.SaveAdditionalAccounts(accounts)
 
             MessageBox.Show("Definições guardadas com sucesso", "Sucesso", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 
-            If newAccounts IsNot Nothing AndAlso newAccounts.Count > 0 Then
-                For Each account In newAccounts
+            If accountsToOpen IsNot Nothing AndAlso accountsToOpen.Count > 0 Then
+                For Each account In accountsToOpen
                     ' The URL is the main account's Outlook URL followed by the email and a
                     ' trailing "/". Tabs open one at a time, with a 2000 ms pause between them.
                     Await MainForm.Instance.AddNewTab($"{MainForm.Instance.mainAccountOutlookUrl}{account.Email}/", account.Email, False)

@@ -73,7 +73,7 @@ Public Class StatsTracker
         End Try
     End Sub
   
-    Private Sub ResetStats(sentCount As Integer)
+    Private Sub DeductSentCount(sentCount As Integer)
         ' Runs counted while the post was under way are kept for the next send.
         My.Settings.ExecuteCount -= sentCount
         My.Settings.LastSync = DateTime.Now
@@ -182,7 +182,7 @@ Public Class StatsTracker
                     If result.ContainsKey("status") AndAlso result("status") = "success" Then
                         ' The sent runs come off the count only after the server replies with status
                         ' success. Any other outcome keeps the count, so it is added to the next send.
-                        ResetStats(CInt(statsData("execute_count")))
+                        DeductSentCount(CInt(statsData("execute_count")))
                         Return True
                     End If
                 End If

@@ -481,7 +481,7 @@ Public Class AhkScripts
     End Property
     ''' <summary>
     ''' Same as UploadPdf except that it skips the Ctrl+G step and starts from focusing
-    ''' ThunderRT6TextBox9. The fixed sleeps are 1000 ms less.
+    ''' ThunderRT6TextBox9. The fixed sleeps are the same.
     ''' </summary>
     Public Shared ReadOnly Property UploadPdfD As String
         Get

@@ -113,10 +113,9 @@ Public Class ExportEmailBetaForm
             Case "buildPattern"
                 Try
                     Dim example = MsgStr(message, "example").Trim()
-                    Dim modeP = message.GetProperty("mode")
                     ' A missing or non-numeric mode throws here and is reported through the error
                     ' dialog below.
-                    Dim result = ReferencePatternBuilder.Build(example, modeP.GetInt32())
+                    Dim result = ReferencePatternBuilder.Build(example, message.GetProperty("mode").GetInt32())
                     If result.ErrorMessage IsNot Nothing Then
                         MessageBox.Show(Me, result.ErrorMessage, "Entrada inválida",
                                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -179,8 +178,7 @@ Public Class ExportEmailBetaForm
             Case "paste"
                 PostJson(New With {.type = "paste", .field = MsgStr(message, "field"), .value = ReadClipboard()})
             Case "syncNuipc"
-                Dim modeP = message.GetProperty("mode")
-                SyncNuipc(modeP.GetInt32(), MsgStr(message, "value"))
+                SyncNuipc(message.GetProperty("mode").GetInt32(), MsgStr(message, "value"))
             Case "syncRef"
                 SyncRef(MsgStr(message, "value"))
             Case "sync"
@@ -314,7 +312,7 @@ Public Class ExportEmailBetaForm
                 Dim pdfPath = Path.Combine(workFolder, Path.GetFileName(dialog.FileName))
                 If Not FileNaming.IsSameFile(pdfPath, dialog.FileName) Then File.Copy(dialog.FileName, pdfPath, True)
 
-                ' Dummy .mht so ProcessName never fails on an empty folder
+                ' Dummy .mht beside the imported PDF in the work folder
                 File.WriteAllText(Path.Combine(workFolder, "001-email.mht"), "MIME-Version: 1.0")
 
                 ' Detect the reference/NUIPC from the PDF, so the references and
@@ -650,15 +648,15 @@ Public Class ExportEmailBetaForm
         ' The default cannot be toggled, so it stays checked through TipoPapelChecked.
         If String.IsNullOrEmpty(value) OrElse value = DefaultTipoPapel Then Return
 
-        Dim managerT As New TipoPapelConfig()
-        Dim checkedLista = managerT.LoadCheckedItems()
+        Dim papelConfig As New TipoPapelConfig()
+        Dim checkedLista = papelConfig.LoadCheckedItems()
         If isChecked Then
             If Not checkedLista.Contains(value) Then checkedLista.Add(value)
         Else
             checkedLista.Remove(value)
         End If
 
-        managerT.SaveCheckedItems(checkedLista)
+        papelConfig.SaveCheckedItems(checkedLista)
         PostTipoPapel()
     End Sub
 
@@ -793,9 +791,9 @@ Public Class ExportEmailBetaForm
     '  inputs.
     ' ═══════════════════════════════════════════════════════════════════
 
-    ''' <summary>Runs an OCR AutoHotkey script, posts the recognised value from
-    ''' the clipboard to the given field and waits for the script's status
-    ''' file. Returns an empty string when the script fails.</summary>
+    ''' <summary>Runs an AutoHotkey script that copies a value from the court's
+    ''' program to the clipboard, waits for the script's status file and posts
+    ''' the value to the given field. Returns an empty string when the script fails.</summary>
     Private Async Function AutoTask(script As String, statusFileName As String, fieldId As String) As Task(Of String)
         Dim value = ""
 

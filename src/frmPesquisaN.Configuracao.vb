@@ -90,7 +90,7 @@ Partial Public Class frmPesquisaN
         Process.Start("https://downloads.example/Downloads/")
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnPasteFromClipboard.Click
+    Private Sub BtnPasteFromClipboard_Click(sender As Object, e As EventArgs) Handles btnPasteFromClipboard.Click
         If Clipboard.ContainsText() Then
             Dim clipboardText As String = Clipboard.GetText()
             If Not String.IsNullOrEmpty(clipboardText) Then
@@ -313,8 +313,8 @@ Partial Public Class frmPesquisaN
 
             For Each item As String In tipoPapelManager.GetTipoPapelList()
                 ' The default type's row is added already checked.
-                Dim isDisabled As Boolean = (item = DEFAULT_TIPO_PAPEL)
-                dgvTipoPapel.Rows.Add(isDisabled, item)
+                Dim isDefault As Boolean = (item = DEFAULT_TIPO_PAPEL)
+                dgvTipoPapel.Rows.Add(isDefault, item)
             Next
 
             AppLogger.Info($"Added {dgvTipoPapel.Rows.Count} rows to DataGridView")
@@ -420,8 +420,7 @@ Partial Public Class frmPesquisaN
             If File.Exists(lastUsedConfigPath) Then
                 ' An empty or whitespace-only file returns "", which matches no combo item, so
                 ' UpdateComboBox falls back to the default type.
-                Dim content As String = File.ReadAllText(lastUsedConfigPath).Trim()
-                Return content
+                Return File.ReadAllText(lastUsedConfigPath).Trim()
             End If
         Catch ex As Exception
             LogError($"Error loading last used value: {ex.Message}")

@@ -143,15 +143,15 @@ Partial Public Class frmPesquisaN
             End Try
 
             ' Exibir o PDF no WebView2
-            Dim tempDisplayDir As String = Path.Combine(Path.GetTempPath(), "display_copy.pdf")
+            Dim displayCopyPath As String = Path.Combine(Path.GetTempPath(), "display_copy.pdf")
             ' The viewer gets a separate copy in the system temp folder, overwritten on each run,
             ' so the working file in TempDir is never held open by the viewer.
             Try
                 ' Copia o ficheiro final para o diretório temporário onde o WebView pode acedê-lo
 
-                File.Copy(targetFilePath, tempDisplayDir, True)
+                File.Copy(targetFilePath, displayCopyPath, True)
 
-                AppLogger.Info($"Cópia para exibição criada em: {tempDisplayDir}")
+                AppLogger.Info($"Cópia para exibição criada em: {displayCopyPath}")
             Catch ex As Exception
                 AppLogger.Info($"Erro ao criar cópia para exibição: {ex.Message}")
                 Return ' Saída antecipada em caso de erro
@@ -161,7 +161,7 @@ Partial Public Class frmPesquisaN
             Try
                 ' A failure here is only logged, so the tab switch below still happens even when
                 ' the viewer shows nothing.
-                Await DisplayPDFInWebView2(tempDisplayDir)
+                Await DisplayPDFInWebView2(displayCopyPath)
                 AppLogger.Info("PDF exibido com sucesso no WebView2")
             Catch ex As Exception
                 AppLogger.Info($"Erro ao exibir PDF: {ex.Message}")
@@ -298,7 +298,7 @@ Partial Public Class frmPesquisaN
             Await AhkScripts.ExecuteScriptAsync(AhkScripts.UploadPdfD, 30000)
 
         Catch ex As Exception
-            LogError($"Error in Executefull: {ex.Message}")
+            LogError($"Error in ExecutefullD: {ex.Message}")
         End Try
     End Sub
 

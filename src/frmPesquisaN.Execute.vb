@@ -176,8 +176,8 @@ Partial Public Class frmPesquisaN
     End Sub
 
     ''' <summary>
-    ''' Shared, so it reaches the form only through Instance. When Instance is Nothing the script
-    ''' still runs but the alert check is skipped.
+    ''' Shared, so it reaches the form only through Instance, which builds a new window when the
+    ''' last one was closed.
     ''' </summary>
     Private Shared Async Sub Syncscf12()
         Try

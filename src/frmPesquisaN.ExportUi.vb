@@ -142,8 +142,8 @@ Partial Public Class frmPesquisaN
     End Sub
 
     Private Sub SaveAndMergeEmails()
-        ' fileProcessor is assigned in UpdateHeaderInfo, so this call needs one of the
-        ' header-control events to have fired first.
+        ' fileProcessor is assigned in the constructor and again in UpdateHeaderInfo on each
+        ' header change.
         fileProcessor.SaveAndMergeEmails()
     End Sub
 
@@ -482,11 +482,11 @@ Partial Public Class frmPesquisaN
             cboDigiType.Items.AddRange(lstDigiConfig.Items.Cast(Of String)().ToArray())
 
             ' Set default selection
-            Dim defaultItem = cboDigiType.Items.IndexOf("Existe Suporte Fisico")
+            Dim defaultIndex = cboDigiType.Items.IndexOf("Existe Suporte Fisico")
             ' Clearing the combo box drops the user's choice. "Existe Suporte Fisico" is
             ' preferred, then the first item. An empty list leaves no selection.
-            If defaultItem >= 0 Then
-                cboDigiType.SelectedIndex = defaultItem
+            If defaultIndex >= 0 Then
+                cboDigiType.SelectedIndex = defaultIndex
             ElseIf cboDigiType.Items.Count > 0 Then
                 cboDigiType.SelectedIndex = 0
             End If
@@ -601,8 +601,7 @@ Partial Public Class frmPesquisaN
             Dim configFile As String = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "config", "regex_ref.txt")
 
             If File.Exists(configFile) Then
-                Dim savedPattern As String = File.ReadAllText(configFile)
-                txtPadraoGerado.Text = savedPattern
+                txtPadraoGerado.Text = File.ReadAllText(configFile)
             End If
         Catch ex As Exception
             LogError($"Erro ao carregar padrão de referência: {ex.Message}")

@@ -58,8 +58,8 @@ Partial Public Class frmPesquisaN
     Private valueToPass As String = ""
     Private isInitialized As Boolean = False
     ''' <summary>
-    ''' This file sits in a config folder next to the executing assembly, not under
-    ''' InstallationManager.ConfigPath like config.txt.
+    ''' This file sits in the config folder next to the executing assembly, beside config.txt
+    ''' (InstallationManager.ConfigPath).
     ''' </summary>
     Private lastUsedConfigPath As String = Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "config", "lastused_tipopapel.txt")
     Private ReadOnly DEFAULT_ITEMS() As String = {"Existe Suporte Fisico", "n.º 13 do art. 144 do CPC"}
@@ -100,8 +100,7 @@ Partial Public Class frmPesquisaN
         _instance.BringToFront()
         _instance.Activate()
 
-        ' SetForegroundWindow asks Windows to move this window to the front even while another
-        ' application has focus.
+        ' SetForegroundWindow brings this window to the front and activates it once more.
         SetForegroundWindow(_instance.Handle)
 
         IsActive = True
@@ -235,7 +234,7 @@ Partial Public Class frmPesquisaN
         txtStrHeaderExport.Text = InstallationManager.TempPath
         txtStrHeaderLog.Text = InstallationManager.ConfigPath
         txtStrHeaderQpdf.Text = InstallationManager.QpdfPath
-        txtStrHeaderOutput.Text = "C:\_HabilusMail"
+        txtStrHeaderOutput.Text = InstallationManager.HabilusMailPath
         chkEnableHeader.Checked = True
         chkDisplayUnidadeComarca.Checked = True
         chkDisplayUnidadeNucleo.Checked = True

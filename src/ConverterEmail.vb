@@ -46,7 +46,7 @@ Public Class ConverterEmail
                 Return
             End If
         End If
-        ' Original DOC to PDF logic for non-Digitalizacao files
+        ' Word-based DOC to PDF logic for non-Digitalizacao files
         AppLogger.Info("Non-Digitalizacao mode: Converting email to PDF")
         Dim wordApp As Microsoft.Office.Interop.Word.Application = Nothing
         Dim doc As Microsoft.Office.Interop.Word.Document = Nothing
@@ -150,7 +150,7 @@ Public Class ConverterEmail
             Throw
         End Try
     End Sub
-    Private Shared Sub AddHeaderToCanvas(targetCanvas As Canvas, headerInfo As HeaderInfo, pageSize As iText.Kernel.Geom.Rectangle)
+    Private Shared Sub AddHeaderToCanvas(targetCanvas As Canvas, headerInfo As HeaderInfo, headerArea As iText.Kernel.Geom.Rectangle)
         Dim headerParagraph = New iText.Layout.Element.Paragraph()
         headerParagraph.SetTextAlignment(TextAlignment.CENTER)
         headerParagraph.SetFontSize(8) ' Reduzir o tamanho da fonte
@@ -203,23 +203,23 @@ Public Class ConverterEmail
         ' Usable area in points, with 50 more held back on each axis. For example, A4 at 842 x 595
         ' with 72-point margins and no gutter gives 842-144-50 = 648 high and 595-144-50 = 401
         ' wide.
-        Dim PageHeight As Double = (Document.PageSetup.PageHeight) - (Document.PageSetup.TopMargin + Document.PageSetup.BottomMargin + 50)
-        Dim PageWidth As Double = Document.PageSetup.PageWidth - (Document.PageSetup.LeftMargin + Document.PageSetup.RightMargin + Document.PageSetup.Gutter + 50)
+        Dim maxImageHeight As Double = (Document.PageSetup.PageHeight) - (Document.PageSetup.TopMargin + Document.PageSetup.BottomMargin + 50)
+        Dim maxImageWidth As Double = Document.PageSetup.PageWidth - (Document.PageSetup.LeftMargin + Document.PageSetup.RightMargin + Document.PageSetup.Gutter + 50)
         Dim sh As InlineShape
         ' The count is read once when the loop starts. Resizing adds or removes no shapes, so the
         ' indexes stay valid. Only inline pictures are scaled; floating shapes keep their size.
-        For imgCount As Integer = 1 To Document.InlineShapes.Count
-            If Document.InlineShapes(imgCount).Type = Microsoft.Office.Interop.Word.WdInlineShapeType.wdInlineShapePicture _
-              Or Document.InlineShapes(imgCount).Type = Microsoft.Office.Interop.Word.WdInlineShapeType.wdInlineShapeLinkedPicture Then
-                sh = Document.InlineShapes(imgCount)
-                If sh.Width > PageWidth Or sh.Height > PageHeight Then
+        For shapeIndex As Integer = 1 To Document.InlineShapes.Count
+            If Document.InlineShapes(shapeIndex).Type = Microsoft.Office.Interop.Word.WdInlineShapeType.wdInlineShapePicture _
+              Or Document.InlineShapes(shapeIndex).Type = Microsoft.Office.Interop.Word.WdInlineShapeType.wdInlineShapeLinkedPicture Then
+                sh = Document.InlineShapes(shapeIndex)
+                If sh.Width > maxImageWidth Or sh.Height > maxImageHeight Then
                     ' With the ratio locked, setting one side makes Word scale the other. Only the
                     ' tighter scale is applied, so both sides end up within bounds. For example,
                     ' 802 x 400 against 401 x 648 gives wScale 0.5 and hScale 1.62, so the width
                     ' becomes 401 and the height 200.
                     sh.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
-                    Dim wScale As Double = PageWidth / sh.Width
-                    Dim hScale As Double = PageHeight / sh.Height
+                    Dim wScale As Double = maxImageWidth / sh.Width
+                    Dim hScale As Double = maxImageHeight / sh.Height
                     If wScale < hScale Then
                         sh.Width = CSng(sh.Width * wScale)
                     Else

@@ -186,8 +186,8 @@ Public Class EmailContentProcessor
 
             ' This is the signed payload, parsed below as a full MIME message. SignedCms
             ' performs no decryption.
-            Dim decryptedContent As Byte() = signedCms.ContentInfo.Content
-            Using ms As New MemoryStream(decryptedContent)
+            Dim signedContent As Byte() = signedCms.ContentInfo.Content
+            Using ms As New MemoryStream(signedContent)
                 Dim innerMessage As MimeMessage = MimeMessage.Load(ms)
 
                 Dim bodyContent As String = innerMessage.HtmlBody
@@ -284,7 +284,7 @@ Public Class EmailContentProcessor
         Return finalResult
     End Function
 
-    Private Function DecryptAndVerifySMIME(smimeData As Byte(), outputFolder As String,
+    Private Function VerifySMIME(smimeData As Byte(), outputFolder As String,
                                 savedFiles As Dictionary(Of String, String),
                                 extractedTextFiles As List(Of String)) As (String, List(Of MimeEntity), List(Of MimePart))
         Try
@@ -299,8 +299,8 @@ Public Class EmailContentProcessor
                 ' Continue processing even if signature verification fails
             End Try
 
-            Dim decryptedContent As Byte() = signedCms.ContentInfo.Content
-            Using ms As New MemoryStream(decryptedContent)
+            Dim signedContent As Byte() = signedCms.ContentInfo.Content
+            Using ms As New MemoryStream(signedContent)
                 Dim innerMessage As MimeMessage = MimeMessage.Load(ms)
 
                 ' Use either HTML body or plain text body
@@ -441,7 +441,7 @@ Public Class EmailContentProcessor
                     currentPart.Content.DecodeTo(outputStream)
                 End Using
 
-                ' Add all attachments to savedFiles for pattern searching
+                ' Record every saved attachment in savedFiles
                 savedFiles.Add(Path.GetFileNameWithoutExtension(fileName).ToLower(), outputPath)
                 AppLogger.Info("Saved attachment: " & outputPath)
 
@@ -462,7 +462,7 @@ Public Class EmailContentProcessor
                         If msgResult IsNot Nothing Then
                             extractedTextFiles.Add(msgResult.MhtPath)
 
-                            ' Add all attachments to savedFiles for pattern searching
+                            ' Record the .mht and the attachments of the .msg file in savedFiles
                             savedFiles.Add(Path.GetFileNameWithoutExtension(msgResult.MhtPath).ToLower(), msgResult.MhtPath)
                             ' Process any attachments extracted from the .msg file
                             For Each attachmentPath As String In msgResult.AttachmentPaths
@@ -520,7 +520,7 @@ Public Class EmailContentProcessor
                 embeddedPart.Message.WriteTo(emlStream)
             End Using
 
-            ' Store the embedded .eml file in savedFiles for pattern searching
+            ' Record the embedded .eml file in savedFiles
             savedFiles.Add(Path.GetFileNameWithoutExtension(embeddedEmlName).ToLower(), embeddedEmlPath)
 
             AppLogger.Info($"Saved embedded message as .eml: {embeddedEmlPath}")
@@ -551,7 +551,7 @@ Public Class EmailContentProcessor
                 rfc822Part.Message.WriteTo(emlStream)
             End Using
 
-            ' Store the embedded .eml file in savedFiles for pattern searching
+            ' Record the embedded .eml file in savedFiles
             savedFiles.Add(Path.GetFileNameWithoutExtension(embeddedEmlName).ToLower(), embeddedEmlPath)
 
             AppLogger.Info($"Saved embedded RFC822 message as .eml: {embeddedEmlPath}")
@@ -913,19 +913,17 @@ Public Class EmailContentProcessor
 
         ' The pattern files are read on every call. A missing file throws out to the caller's
         ' catch, and the search for that message is skipped.
-        Dim patterns_ref As String() = File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "regex_nuipc.txt"))
-        ' The variable names do not match the files: patterns_ref holds regex_nuipc.txt and
-        ' patterns_edp holds regex_ref.txt. patterns_edp is the list passed as SearchPattern's
-        ' patterns_ref, so regex_ref.txt matches go to lstResultsRef and regex_nuipc.txt
-        ' matches go to lstResults.
-        Dim patterns_edp As String() = File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "regex_ref.txt"))
+        Dim patterns_nuipc As String() = File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "regex_nuipc.txt"))
+        ' patterns_ref is the list passed as SearchPattern's patterns_ref, so regex_ref.txt
+        ' matches go to lstResultsRef and regex_nuipc.txt matches go to lstResults.
+        Dim patterns_ref As String() = File.ReadAllLines(Path.Combine(InstallationManager.ConfigPath, "regex_ref.txt"))
 
         ' Combine both arrays
         Dim searchPatterns As String()
-        searchPatterns = patterns_ref.Concat(patterns_edp).ToArray()
+        searchPatterns = patterns_nuipc.Concat(patterns_ref).ToArray()
         For Each strPattern In searchPatterns
 
-            SearchPattern(strPattern, itemSubject, itemBody, Me.myFormInstance, patterns_edp, False)
+            SearchPattern(strPattern, itemSubject, itemBody, Me.myFormInstance, patterns_ref, False)
 
         Next
 
@@ -941,13 +939,13 @@ Public Class EmailContentProcessor
                 Dim attachmentText As String = ExtractTextFromPDF(filePath)
                 ' Search in the text extracted from the PDF
                 For Each strPattern In searchPatterns
-                    SearchPattern(strPattern, Path.GetFileName(filePath), attachmentText, Me.myFormInstance, patterns_edp, True)
+                    SearchPattern(strPattern, Path.GetFileName(filePath), attachmentText, Me.myFormInstance, patterns_ref, True)
                 Next
             ElseIf fileExtension = ".txt" OrElse fileExtension = ".html" OrElse fileExtension = ".htm" OrElse fileExtension = ".mht" Then
                 ' For text-based attachments, read and search within them directly
                 Dim attachmentText As String = File.ReadAllText(filePath)
                 For Each strPattern In searchPatterns
-                    SearchPattern(strPattern, Path.GetFileName(filePath), attachmentText, Me.myFormInstance, patterns_edp, True)
+                    SearchPattern(strPattern, Path.GetFileName(filePath), attachmentText, Me.myFormInstance, patterns_ref, True)
 
                 Next
             End If

@@ -131,9 +131,7 @@ Public Class FileProcessor
                 End Try
             Next
 
-            Dim info = _headerInfo
-
-            Dim fileName As String = $"{CleanFileName(info.HeaderText)}.pdf"
+            Dim fileName As String = $"{CleanFileName(_headerInfo.HeaderText)}.pdf"
 
             mergedPdfPath = Path.Combine(outputPath, fileName)
 
@@ -275,8 +273,8 @@ Public Class FileProcessor
         Next
 
         ' Audio and video go up with the PDFs, so MoveAudioVideoFiles finds them in the export folder.
-        For Each pdfFile As String In Directory.GetFiles(directoryPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf" OrElse MediaTypes.IsAudioVideo(f))
-            Dim destPath As String = Path.Combine(mainDir, Path.GetFileName(pdfFile))
+        For Each movedFile As String In Directory.GetFiles(directoryPath).Where(Function(f) Path.GetExtension(f).ToLower() = ".pdf" OrElse MediaTypes.IsAudioVideo(f))
+            Dim destPath As String = Path.Combine(mainDir, Path.GetFileName(movedFile))
             Try
                 ' Existing PDFs are never overwritten. A clash on "a.pdf" becomes "a (1).pdf",
                 ' then "a (2).pdf", and so on, until a free name is found.
@@ -289,9 +287,9 @@ Public Class FileProcessor
                     End While
                     destPath = newDestPath
                 End If
-                File.Move(pdfFile, destPath)
+                File.Move(movedFile, destPath)
             Catch ex As Exception
-                AppLogger.Error($"Error moving {pdfFile} to {destPath}. Error: {ex.Message}")
+                AppLogger.Error($"Error moving {movedFile} to {destPath}. Error: {ex.Message}")
             End Try
         Next
 
@@ -416,9 +414,7 @@ Public Class FileProcessor
                 Return String.Empty
             End If
 
-            Dim info = _headerInfo
-
-            Dim fileName As String = $"{CleanFileName(info.HeaderText)}.pdf"
+            Dim fileName As String = $"{CleanFileName(_headerInfo.HeaderText)}.pdf"
             Dim outputFile As String = Path.Combine(outputFolderPath, fileName)
 
             AppLogger.Info($"Output file will be: {outputFile}")
@@ -735,11 +731,11 @@ Public Class FileProcessor
                             Next
 
                             ' Destination: first page of this PDF in the merged document
-                            Dim destPage = PdfExplicitDestination.CreateFit(pdfDoc.GetPage(currentPageIndex + 1))
+                            Dim destination = PdfExplicitDestination.CreateFit(pdfDoc.GetPage(currentPageIndex + 1))
 
 
                             ' Add a destination entry to the root outline node
-                            rootOutline.AddDestination(destPage)
+                            rootOutline.AddDestination(destination)
 
                             ' Update the global page index for the next PDF's pages
                             currentPageIndex += pageCount
@@ -764,8 +760,7 @@ Public Class FileProcessor
     Private Function CopyPDFsToOutput(inputFolderPath As String, outputFolderPath As String) As String
         Try
             ' Fetch header information to create the filename
-            Dim info = _headerInfo
-            Dim fileName As String = $"{CleanFileName(info.HeaderText)}.pdf"
+            Dim fileName As String = $"{CleanFileName(_headerInfo.HeaderText)}.pdf"
             Dim firstFilePath = Path.Combine(outputFolderPath, fileName)
 
             ' Get all PDFs in the input folder

@@ -369,11 +369,8 @@ Public Class ProcessingForm
 
                 ' iText page numbers are 1-based.
                 For pageNum = 1 To totalPages
-                    ' Create local copy for the lambda function
-                    Dim currentPage As Integer = pageNum
-
                     ' Process each page
-                    Dim page As PdfPage = pdf.GetPage(currentPage)
+                    Dim page As PdfPage = pdf.GetPage(pageNum)
 
                     ' Get text from page using PdfTextExtractor
                     Dim strategy As ITextExtractionStrategy = New LocationTextExtractionStrategy()
@@ -398,7 +395,7 @@ Public Class ProcessingForm
                     Next
 
                     ' Update progress
-                    UpdatePdfStatus(currentPage, totalPages)
+                    UpdatePdfStatus(pageNum, totalPages)
                 Next
             End Using
         Catch ex As Exception
@@ -908,7 +905,7 @@ Public Class ProcessingForm
                 MessageBox.Show($"Dados exportados com sucesso para {sFilePath}",
             "Exportação Concluída", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Finally
-                ' Cleanup in reverse order of creation
+                ' Cleanup: workbook, worksheet, then Excel
                 If xlWorkBook IsNot Nothing Then
                     ' The workbook is already saved by SaveAs, so it is closed without saving
                     ' again before Excel quits.

@@ -605,8 +605,7 @@ Public Class frmDigitalizacao
         ' Join the column names into a single string for logging
         Dim columnNames As String = String.Join(", ", DataGridView2.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name))
 
-        Dim message As String = $"DataGridView2 Column Names: {columnNames}"
-        LogError(message)
+        LogError($"DataGridView2 Column Names: {columnNames}")
     End Sub
     Private flashing As Boolean = False
     Private countDevolvida As Integer = 0
@@ -785,7 +784,7 @@ Public Class frmDigitalizacao
                 LogExecution($"Origem: {If(Not String.IsNullOrWhiteSpace(manual), "Manual", "Detectado")}")
 
                 Dim outputFilePath = Path.Combine(InstallationManager.TempPath, $"{barcodeText}.txt")
-                Dim clipboardFilePath = Path.Combine(InstallationManager.TempPath, $"REG{barcodeText}.txt")
+                Dim regFilePath = Path.Combine(InstallationManager.TempPath, $"REG{barcodeText}.txt")
 
 
                 ' Copia para Clipboard
@@ -809,15 +808,15 @@ Public Class frmDigitalizacao
 
                     If Not String.IsNullOrWhiteSpace(extractedValue) Then
 
-                        LogExecution($"Verificando arquivo REG: {clipboardFilePath}")
-                        If File.Exists(clipboardFilePath) Then
+                        LogExecution($"Verificando arquivo REG: {regFilePath}")
+                        If File.Exists(regFilePath) Then
 
-                            Dim clipboardText = File.ReadAllText(clipboardFilePath, Encoding.GetEncoding("ISO-8859-1"))
-                            LogExecution($"Arquivo REG{barcodeText}.txt encontrado. Tamanho: {clipboardText.Length} caracteres")
+                            Dim regText = File.ReadAllText(regFilePath, Encoding.GetEncoding("ISO-8859-1"))
+                            LogExecution($"Arquivo REG{barcodeText}.txt encontrado. Tamanho: {regText.Length} caracteres")
 
-                            If Not String.IsNullOrWhiteSpace(clipboardText) Then
+                            If Not String.IsNullOrWhiteSpace(regText) Then
 
-                                Dim parts = clipboardText.Split(New String() {"||"}, StringSplitOptions.None)
+                                Dim parts = regText.Split(New String() {"||"}, StringSplitOptions.None)
                                 LogExecution($"Dados parseados: {parts.Length} partes encontradas")
 
                                 If parts.Length >= 5 Then
@@ -831,7 +830,7 @@ Public Class frmDigitalizacao
 
                             End If
                         Else
-                            LogExecution($"Arquivo REG não encontrado: {clipboardFilePath}")
+                            LogExecution($"Arquivo REG não encontrado: {regFilePath}")
                         End If
                     Else
                         LogExecution($"Arquivo {barcodeText}.txt está vazio. Iniciando processo de registro...")
